@@ -1,0 +1,35 @@
+Imports System.Runtime.Serialization.Json
+Imports System.Windows.Resources
+Imports System.Windows.Media
+Imports System.Windows.Controls
+
+Module utils
+
+    ''' <summary>
+    ''' Builds an arc to the given point with equal radii, always taking the shorter arc. Like LSeg,
+    ''' the segment starts where the previous segment in its figure ended.
+    ''' </summary>
+    Public Function ArcSeg(ByVal shieldLeft As Double, ByVal shieldTop As Double, ByVal radius As Double) As ArcSegment
+        Dim ArcSeg1 As New System.Windows.Media.ArcSegment
+        ArcSeg1.Point = New System.Windows.Point(shieldLeft, shieldTop)
+        ArcSeg1.IsLargeArc = False
+        ArcSeg1.Size = New System.Windows.Size(radius, radius)
+        Return ArcSeg1
+    End Function
+
+    Public Function LSeg(ByVal shieldLeft As Double, ByVal shieldTop As Double) As LineSegment
+        Dim LSeg1 As New System.Windows.Media.LineSegment
+        LSeg1.Point = New System.Windows.Point(shieldLeft, shieldTop)
+        Return LSeg1
+    End Function
+
+    Public Enum RectTypes
+        Field
+        Thumbs
+    End Enum
+
+    Public Enum ScreenAreaTypes
+        DivisionOfField
+        Charge
+    End Enum
+End Module
