@@ -4,6 +4,7 @@ Partial Public Class App
     Inherits Application
     Private _ShieldMode As Integer = 0   '0 = full designer, 1 = reading mode, 2 = user entry mode
     Private _DevMode As Boolean = False
+    Private _contentLoaded As Boolean
 
     Public ReadOnly Property ShieldMode() As Integer
         Get
@@ -20,6 +21,17 @@ Partial Public Class App
     Public Sub New()
         Me.InitializeComponent()
 
+    End Sub
+
+    ''' <summary>
+    ''' Loads App.xaml onto this application.
+    ''' </summary>
+    Public Sub InitializeComponent()
+        If _contentLoaded Then
+            Return
+        End If
+        _contentLoaded = True
+        Application.LoadComponent(Me, New System.Uri("/ShieldDesigner;component/App.xaml", System.UriKind.Relative))
     End Sub
 
     ' Executes when the application is launched 

@@ -241,7 +241,7 @@ Public Class Charge
     ''' </summary>
     Private Function RoundelNamePlural() As String
         Select Case _fill1.TinctureValue1
-            Case ChargeFill.BaseTinctures.[Or]
+            Case ChargeFill.BaseTinctures.Gold
                 Return "bezants"
             Case ChargeFill.BaseTinctures.Argent
                 Return "plates"
@@ -263,7 +263,7 @@ Public Class Charge
     Private Function RoundelName() As String
 
         Select Case _fill1.TinctureValue1
-            Case ChargeFill.BaseTinctures.[Or]
+            Case ChargeFill.BaseTinctures.Gold
                 Return "a bezant"
             Case ChargeFill.BaseTinctures.Argent
                 Return "a plate"

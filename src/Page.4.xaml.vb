@@ -137,14 +137,14 @@ Partial Public Class Page
     End Function
     Private Function GetRect(rectType As utils.RectTypes) As myRect
         Select Case rectType
-            Case utils.RectTypes.Shield
+            Case utils.RectTypes.Field
                 With GetRect
                     .t = m_dblShieldTop
                     .l = m_dblShieldLeft
                     .w = m_dblShieldWidth
                     .h = m_dblShieldHeight
                 End With
-            Case utils.RectTypes.ChargeLeft
+            Case utils.RectTypes.Thumbs
                 With GetRect
                     .t = 0
                     .l = 0
@@ -168,13 +168,6 @@ Partial Public Class Page
             .mid_h = .h * 0.48
         End With
     End Function
-    Private Structure myRect
-        Dim t As Double
-        Dim l As Double
-        Dim w As Double
-        Dim h As Double
-        Dim mid_h As Double
-    End Structure
 #End Region
 #Region "Blazon"
     Private Function ChargeFillCompare(v_cfill1 As ChargeFill, v_cfill2 As ChargeFill) As Boolean
@@ -192,7 +185,7 @@ Partial Public Class Page
         ' With no field division the check always passes. Both operands of And are evaluated,
         ' though, so the secondary field's fill is read even then. Only the primary and secondary
         ' fills are compared.
-        If Not (m_theShield.DivisionOfField = Shield.FieldDivisions.None) And ChargeFillCompare(m_theShield.Division(Shield.Fields.PrimaryField).Fill, m_theShield.Division(Shield.Fields.SecondaryField).Fill) Then
+        If Not (m_theShield.DivisionOfField = Shield.FieldDivisions.None) And ChargeFillCompare(m_theShield(1).Fill, m_theShield(2).Fill) Then
             CheckBlazon = False
             r_sMessage = "The same colour has been used twice. Please correct"
         End If
@@ -209,22 +202,22 @@ Partial Public Class Page
         If CheckBlazon(GetBlazoning) Then
             GetBlazoning = "A shield "
             If m_theShield.DivisionOfField = Shield.FieldDivisions.None Then
-                GetBlazoning = GetBlazoning & m_theShield.Division(Shield.Fields.PrimaryField).Fill.Blazon
+                GetBlazoning = GetBlazoning & m_theShield(1).Fill.Blazon
             Else
                 GetBlazoning = GetBlazoning & getDivisionName(m_theShield.DivisionOfField, m_theShield.DivisionCount) & " "
                 ' Divisions not listed in either case get only their name and a trailing space,
                 ' with no tinctures.
                 Select Case m_theShield.DivisionOfField
                     Case Shield.FieldDivisions.Quarterly, Shield.FieldDivisions.PerBend, Shield.FieldDivisions.PerBendSinister, Shield.FieldDivisions.PerSaltire, _
-                         Shield.FieldDivisions.PerCheveron, Shield.FieldDivisions.PerPall, Shield.FieldDivisions.FessBarry, Shield.FieldDivisions.PaleBarry, _
-                         Shield.FieldDivisions.PerPaleBarry, Shield.FieldDivisions.PerBendBarry
-                        GetBlazoning = GetBlazoning & m_theShield.Division(Shield.Fields.PrimaryField).Fill.Blazon & " and " & m_theShield.Division(Shield.Fields.SecondaryField).Fill.Blazon
+                         Shield.FieldDivisions.PerCheveron, Shield.FieldDivisions.PerPall, Shield.FieldDivisions.Barry, Shield.FieldDivisions.Gyronny, _
+                         Shield.FieldDivisions.Paly, Shield.FieldDivisions.Bendy
+                        GetBlazoning = GetBlazoning & m_theShield(1).Fill.Blazon & " and " & m_theShield(2).Fill.Blazon
                     Case Shield.FieldDivisions.PerPale, Shield.FieldDivisions.PerFess
                         ' A partition line is named only for per pale and per fess, the two
                         ' divisions that the line picker offers. Example: "per pale " & "embattled
                         ' " & primary & " and " & secondary.
                         If Not (m_theShield.FieldLineType = Shield.LineTypes.None) Then GetBlazoning = GetBlazoning & getLineName(m_theShield.FieldLineType) & " "
-                        GetBlazoning = GetBlazoning & m_theShield.Division(Shield.Fields.PrimaryField).Fill.Blazon & " and " & m_theShield.Division(Shield.Fields.SecondaryField).Fill.Blazon
+                        GetBlazoning = GetBlazoning & m_theShield(1).Fill.Blazon & " and " & m_theShield(2).Fill.Blazon
                 End Select
             End If
 
@@ -439,7 +432,7 @@ Partial Public Class Page
                 Return "per saltire"
             Case Shield.FieldDivisions.Quarterly
                 Return "quarterly"
-            Case Shield.FieldDivisions.FessBarry
+            Case Shield.FieldDivisions.Barry
                 getDivisionName = "Barry of "
                 ' A count of zero falls back to a default: six for barry, paly and bendy, eight
                 ' for the "Gyronny of" case.
@@ -448,21 +441,21 @@ Partial Public Class Page
                 Else
                     getDivisionName = getDivisionName & numericToText(v_iDivisionCount)
                 End If
-            Case Shield.FieldDivisions.PaleBarry
+            Case Shield.FieldDivisions.Gyronny
                 getDivisionName = "Gyronny of "
                 If v_iDivisionCount = 0 Then
                     getDivisionName = getDivisionName & "eight"
                 Else
                     getDivisionName = getDivisionName & numericToText(v_iDivisionCount)
                 End If
-            Case Shield.FieldDivisions.PerPaleBarry
+            Case Shield.FieldDivisions.Paly
                 getDivisionName = "Paly of "
                 If v_iDivisionCount = 0 Then
                     getDivisionName = getDivisionName & "six"
                 Else
                     getDivisionName = getDivisionName & numericToText(v_iDivisionCount)
                 End If
-            Case Shield.FieldDivisions.PerBendBarry
+            Case Shield.FieldDivisions.Bendy
                 getDivisionName = "Bendy of "
                 If v_iDivisionCount = 0 Then
                     getDivisionName = getDivisionName & "six"

@@ -350,16 +350,16 @@ Partial Public Class Page
                 ' would end anyway.
                 GoTo finish
 
-            Case utils.ScreenAreaTypes.Field
+            Case utils.ScreenAreaTypes.DivisionOfField
                 ' Only field items 1 to 3 are handled. Any other number changes nothing, but
                 ' ChangeMade still runs.
                 Select Case m_selectedScreenItem.itemNum
                     Case 1
-                        m_theShield.item(1).SetFillType(v_chargefill.FillType, v_chargefill.TinctureValue1, v_chargefill.TinctureValue2)
+                        m_theShield(1).SetFillType(v_chargefill.FillType, v_chargefill.TinctureValue1, v_chargefill.TinctureValue2)
                     Case 2
-                        m_theShield.item(2).SetFillType(v_chargefill.FillType, v_chargefill.TinctureValue1, v_chargefill.TinctureValue2)
+                        m_theShield(2).SetFillType(v_chargefill.FillType, v_chargefill.TinctureValue1, v_chargefill.TinctureValue2)
                     Case 3
-                        m_theShield.item(3).SetFillType(v_chargefill.FillType, v_chargefill.TinctureValue1, v_chargefill.TinctureValue2)
+                        m_theShield(3).SetFillType(v_chargefill.FillType, v_chargefill.TinctureValue1, v_chargefill.TinctureValue2)
                 End Select
 
         End Select

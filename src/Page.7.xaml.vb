@@ -47,8 +47,8 @@ Partial Public Class Page
                                 v_item1_count = m_oaChargePosGroups(v_iNewSubOrdinary_index).Count
                                 ' Position group items are numbered from 1, not 0.
                                 For v_item1_index = 1 To v_item1_count
-                                    v_xpos1 = m_oaChargePosGroups(v_iNewSubOrdinary_index).Item(v_item1_index).PosX
-                                    v_ypos1 = m_oaChargePosGroups(v_iNewSubOrdinary_index).Item(v_item1_index).PosY
+                                    v_xpos1 = m_oaChargePosGroups(v_iNewSubOrdinary_index)(v_item1_index).PosX
+                                    v_ypos1 = m_oaChargePosGroups(v_iNewSubOrdinary_index)(v_item1_index).PosY
                                     ' A PosY of -1 is compared as 50. The same applies to the
                                     ' other group below.
                                     If v_ypos1 = -1 Then
@@ -56,8 +56,8 @@ Partial Public Class Page
                                     End If
                                     v_item2_count = m_oaChargePosGroups(v_iTmpSubOrdinary_index).Count
                                     For v_item2_index = 1 To v_item2_count
-                                        v_xpos2 = m_oaChargePosGroups(v_iTmpSubOrdinary_index).Item(v_item2_index).PosX
-                                        v_ypos2 = m_oaChargePosGroups(v_iTmpSubOrdinary_index).Item(v_item2_index).PosY
+                                        v_xpos2 = m_oaChargePosGroups(v_iTmpSubOrdinary_index)(v_item2_index).PosX
+                                        v_ypos2 = m_oaChargePosGroups(v_iTmpSubOrdinary_index)(v_item2_index).PosY
                                         If v_ypos2 = -1 Then
                                             v_ypos2 = 50
                                         End If

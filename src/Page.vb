@@ -291,13 +291,13 @@ Partial Public Class Page
             Dim sld As Slider = CType(sender, Slider)
             ' Math.Round rounds halves to even, so 2.5 becomes 2.
             Dim iSliderVal As Double = Math.Round(sld.Value)
-            ' Every selection other than a tierce division resets the count to 6.
+            ' Every selection other than barry, paly or bendy resets the count to 6.
             Dim iNewValue As Integer = 6
 
             Select Case m_selectedScreenItem.areaType
                 Case utils.ScreenAreaTypes.DivisionOfField
                     Select Case m_theShield.DivisionOfField
-                        Case Shield.FieldDivisions.BarTierce, Shield.FieldDivisions.PaleTierce, Shield.FieldDivisions.BendTierce
+                        Case Shield.FieldDivisions.Barry, Shield.FieldDivisions.Paly, Shield.FieldDivisions.Bendy
                             ' Each slider step adds two divisions: slider 1 gives 6, slider 3
                             ' gives 10.
                             iNewValue = 6 + ((CInt(iSliderVal) - 1) * 2)

@@ -299,7 +299,7 @@ Partial Public Class Page
         Dim iBattle As Integer
 
         Select Case v_linetype
-            Case Shield.LineTypes.LINE
+            Case Shield.LineTypes.None
                 ' A reversed line assumes the path is already at v_endpoint and finishes at
                 ' v_startpoint. A normal line assumes the opposite.
                 If v_bReverse = True Then
@@ -403,7 +403,7 @@ Partial Public Class Page
                     Next
                 Else
                 End If
-            Case Shield.LineTypes.Raguly
+            Case Shield.LineTypes.Ragully
                 dToothDepth = 20
                 dToothLineWidth = v_endpoint.X - v_startpoint.X
                 ' Raguly counts in fixed steps of 20 units, the tooth depth, not
@@ -447,7 +447,7 @@ Partial Public Class Page
                     Next
                 Else
                 End If
-            Case Shield.LineTypes.Embattled1
+            Case Shield.LineTypes.Embattled
                 dBattleLineWidth = v_endpoint.X - v_startpoint.X
                 numberofEMBArcs = Math.Floor(dBattleLineWidth / m_dblEmbattledIndent)
                 If numberofEMBArcs Mod 2 = 1 Then
@@ -535,7 +535,7 @@ Partial Public Class Page
         Dim i As Integer
 
         Select Case v_linetype
-            Case Shield.LineTypes.LINE
+            Case Shield.LineTypes.None
                 If v_bReverse = True Then
                     r_clipPath.addLineTo(v_startpoint)
                 Else
@@ -601,7 +601,7 @@ Partial Public Class Page
                     r_clipPath.addLineTo(v_startpoint.X - m_dblEmbattledIndent, createdEMB3 + dDovetailHeight * 2 + dOverhang)
                     createdEMB3 = createdEMB3 + (dDovetailHeight * 2)
                 Next
-            Case Shield.LineTypes.Embattled1
+            Case Shield.LineTypes.Embattled
                 embatLWidth = v_endpoint.Y - v_startpoint.Y
                 numberofEMBArcs = Math.Floor(CDbl(embatLWidth / m_dblEmbattledIndent))
                 If numberofEMBArcs Mod 2 = 1 Then
@@ -620,7 +620,7 @@ Partial Public Class Page
                     r_clipPath.addLineTo(v_startpoint.X - m_dblEmbattledIndent, createdEMB4 + dEmbatLWidth * 2)
                     createdEMB4 = createdEMB4 + (dEmbatLWidth * 2)
                 Next i2
-            Case Shield.LineTypes.Raguly
+            Case Shield.LineTypes.Ragully
                 dragonTeethLWidth = v_endpoint.Y - v_startpoint.Y
                 dToothDepth = 20
                 evenRightLineParts2 = Math.Floor(CDbl(dragonTeethLWidth / dToothDepth))
@@ -681,12 +681,12 @@ Partial Public Class Page
         Dim rtnVal As Double = 0
 
         Select Case v_linetype
-            Case Shield.LineTypes.LINE
+            Case Shield.LineTypes.None
                 rtnVal = 0 'No adjustment required
             Case Shield.LineTypes.Angled, _
                     Shield.LineTypes.Bevilled
                 rtnVal = -m_dblAngledIndent / 2
-            Case Shield.LineTypes.Embattled1
+            Case Shield.LineTypes.Embattled
                 rtnVal = m_dblEmbattledIndent / 2
             Case Shield.LineTypes.Dovetailed
                 rtnVal = m_dblEmbattledIndent / 2
@@ -695,7 +695,7 @@ Partial Public Class Page
             Case Shield.LineTypes.Engrailed, _
                     Shield.LineTypes.Invected
                 rtnVal = -m_dblEmbattledIndent / 2
-            Case Shield.LineTypes.Raguly
+            Case Shield.LineTypes.Ragully
                 rtnVal = 0
             Case Else
                 rtnVal = 0

@@ -29,7 +29,7 @@ Partial Public Class Page
         ' Called before the thumbnails are built so the rest of the screen is disabled while the
         ' popup is open.
         DisableAllOptions()
-        LHshield.Field.SetFillType(ChargeFill.FillTypes.Tincture, ChargeFill.BaseTinctures.Sable, ChargeFill.BaseTinctures.Sable)
+        LHshield(1).SetFillType(ChargeFill.FillTypes.Tincture, ChargeFill.BaseTinctures.Sable, ChargeFill.BaseTinctures.Sable)
 
         ' Areas 1 to 3 get different tinctures so each division shows as contrasting areas in its
         ' thumbnail.
@@ -251,7 +251,7 @@ Partial Public Class Page
                 PopupItemDetails.Text = "The Bend: A diagonal line from dexter chief to sinister base. The " & _
                         "line is normally a fifth of the width of the shield, but increases to a third when " & _
                         "charges are placed upon it."
-            Case Charge.HonourableOrdinaries.Bend_Sinister
+            Case Charge.HonourableOrdinaries.BendSinister
                 PopupItemDetails.Text = "The Bend Sinister: A diagonal line from sinister chief to dexter " & _
                         "base. The line is normally a fifth of the width of the shield, but increases to a " & _
                         "third when charges are placed upon it."
@@ -313,6 +313,28 @@ Partial Public Class Page
             m_selectedScreenItem.itemNum = 1
             ShowSelection()
         End If
+
+    End Sub
+
+    ''' <summary>
+    ''' The "Set Field Division" tool opens the division popup, page 0 of MoreOrdinaries_Click.
+    ''' </summary>
+    Private Sub AddFieldDiv_handler(ByVal sender As System.Object, ByVal e As RoutedEventArgs)
+        If m_bScreenDisabled = True Then Exit Sub
+
+        m_iPopupPageID = 0
+        ShowPopupDivOfField()
+
+    End Sub
+
+    ''' <summary>
+    ''' The "Add A Charge" tool opens the charge popup on its first page, the honourable ordinaries.
+    ''' </summary>
+    Private Sub AddOrdinary_handler(ByVal sender As System.Object, ByVal e As RoutedEventArgs)
+        If m_bScreenDisabled = True Then Exit Sub
+
+        m_iChargesPageNumber = 0
+        ShowPopupOrdinaries()
 
     End Sub
 

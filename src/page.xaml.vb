@@ -312,62 +312,62 @@ Partial Public Class Page
                 ' *********************************
                 ' uni-coloured shield
 
-                DrawAreaNone(cnvsTarget, rectShield, v_shield.Item(1).Fill)
+                DrawAreaNone(cnvsTarget, rectShield, v_shield(1).Fill)
 
             Case Shield.FieldDivisions.PerPale
                 ' *********************************
                 ' Per Pale : line divides field vetically into two
 
-                DrawAreaPerPale(cnvsTarget, rectShield, v_shield.Item(1).Fill, v_shield.Item(2).Fill, v_bFullDetail)
+                DrawAreaPerPale(cnvsTarget, rectShield, v_shield(1).Fill, v_shield(2).Fill, v_bFullDetail)
 
             Case Shield.FieldDivisions.PerFess
                 ' *********************************
                 ' Per Fess : line divides field horizontally into two
 
-                DrawAreaPerFess(cnvsTarget, rectShield, v_shield.Item(1).Fill, v_shield.Item(2).Fill, v_bFullDetail)
+                DrawAreaPerFess(cnvsTarget, rectShield, v_shield(1).Fill, v_shield(2).Fill, v_bFullDetail)
 
             Case Shield.FieldDivisions.PerBend
                 ' *********************************
                 ' Per Bend : line divides field diagonally into two
 
-                DrawShieldPerBend(cnvsTarget, rectShield, v_shield.Item(1).Fill, v_shield.Item(2).Fill)
+                DrawShieldPerBend(cnvsTarget, rectShield, v_shield(1).Fill, v_shield(2).Fill)
 
             Case Shield.FieldDivisions.PerBendSinister
                 ' *********************************
                 ' Per Bend Sinister : line divides field diagonally into two
 
-                DrawShieldPerBendSinister(cnvsTarget, rectShield, v_shield.Item(1).Fill, v_shield.Item(2).Fill)
+                DrawShieldPerBendSinister(cnvsTarget, rectShield, v_shield(1).Fill, v_shield(2).Fill)
 
             Case Shield.FieldDivisions.Quarterly
                 ' *********************************
                 ' Quarterly Shield
 
-                DrawShieldQuarterly(cnvsTarget, rectShield, v_shield.Item(1).Fill, v_shield.Item(2).Fill)
+                DrawShieldQuarterly(cnvsTarget, rectShield, v_shield(1).Fill, v_shield(2).Fill)
 
             Case Shield.FieldDivisions.PerSaltire
                 ' *************************************************
                 ' Per Saltire : line divides field diagonally into two
 
 
-                DrawShieldPerSaltire(cnvsTarget, rectShield, v_shield.Item(1).Fill, v_shield.Item(2).Fill)
+                DrawShieldPerSaltire(cnvsTarget, rectShield, v_shield(1).Fill, v_shield(2).Fill)
 
             Case Shield.FieldDivisions.PerCheveron
                 ' *************************************************
                 ' Per Cheveron - like the Vee in the flags of New Zealand and Jamaica
 
-                DrawShieldPerCheveron(cnvsTarget, rectShield, v_shield.Item(1).Fill, v_shield.Item(2).Fill)
+                DrawShieldPerCheveron(cnvsTarget, rectShield, v_shield(1).Fill, v_shield(2).Fill)
 
             Case Shield.FieldDivisions.Barry
-                DrawShieldBarry(cnvsTarget, rectShield, v_shield.Item(1).Fill, v_shield.Item(2).Fill, v_shield.DivisionCount)
+                DrawShieldBarry(cnvsTarget, rectShield, v_shield(1).Fill, v_shield(2).Fill, v_shield.DivisionCount)
 
             Case Shield.FieldDivisions.Gyronny
-                DrawShieldGyronny(cnvsTarget, rectShield, v_shield.Item(1).Fill, v_shield.Item(2).Fill)
+                DrawShieldGyronny(cnvsTarget, rectShield, v_shield(1).Fill, v_shield(2).Fill)
 
             Case Shield.FieldDivisions.Paly
-                DrawShieldPaly(cnvsTarget, rectShield, v_shield.Item(1).Fill, v_shield.Item(2).Fill, v_shield.DivisionCount)
+                DrawShieldPaly(cnvsTarget, rectShield, v_shield(1).Fill, v_shield(2).Fill, v_shield.DivisionCount)
 
             Case Shield.FieldDivisions.Bendy
-                DrawShieldBendy(cnvsTarget, rectShield, v_shield.Item(1).Fill, v_shield.Item(2).Fill, v_shield.DivisionCount)
+                DrawShieldBendy(cnvsTarget, rectShield, v_shield(1).Fill, v_shield(2).Fill, v_shield.DivisionCount)
 
         End Select
 

@@ -32,4 +32,21 @@ Module utils
         DivisionOfField
         Charge
     End Enum
+
+    ''' <summary>
+    ''' Charge.Diminutive of a cross: 1 is the quarterly pierced cross, any other value the plain one.
+    ''' </summary>
+    Public Enum DiminuitiveOfCross
+        Standard = 0
+        Pierced = 1
+    End Enum
+
+    ''' <summary>
+    ''' The shield modes that the designer tests by name, compared with App.ShieldMode.
+    ''' </summary>
+    Public Enum ShieldDesignMode
+        DivOfField = 2
+        Party = 3
+        Transition = 4
+    End Enum
 End Module
