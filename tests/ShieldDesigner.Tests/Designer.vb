@@ -84,6 +84,11 @@ Public Class Designer
                 CInt(ItemField(e.Tag, "areaType")) = If(isCharge, 1, 0) AndAlso CInt(ItemField(e.Tag, "itemNum")) = itemNum).ToList()
     End Function
 
+    ''' <summary>Whether the shape drawn last on the main shield, the one on top, is a charge. Each redraw adds its shapes over the last.</summary>
+    Public Function TopIsCharge() As Boolean
+        Return CInt(ItemField(CType(Find(Of Panel)("ShieldArea").Children.Last(), FrameworkElement).Tag, "areaType")) = 1
+    End Function
+
     Public Function SavedShield() As String
         Using store As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForApplication()
             Using reader As New StreamReader(store.OpenFile(StorageFile, FileMode.Open))
