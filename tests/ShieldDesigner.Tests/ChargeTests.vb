@@ -22,8 +22,9 @@ Public Class ChargeTests
     End Function
 
     <Fact>
-    Public Sub TheChargeToolPutsOnOneOrdinary()
-        Dim d As New Designer("5")
+    Public Sub TheChargeToolPutsOnOneOrdinaryAndTidiesTheCharges()
+        Dim d As New Designer("5", Saved.ShieldXml(0, Saved.SubOrdinary(Charge.SubOrdinaries.Roundel, 2, 5)))
+        Assert.Equal("A shield azure three bezants", d.Blazon)
         OpenChargeTool(d)
         Assert.Equal(Visibility.Visible, d.Find(Of Canvas)("Popup1").Visibility)
         Assert.Equal("Add a Charge / Honourable Ordinary", Title(d))
@@ -75,7 +76,18 @@ Public Class ChargeTests
         AddSubOrdinary(d, "2", "Bezant", 1)
         AddSubOrdinary(d, "1", "Greek", 0)
         Assert.Equal("A shield azure a greek cross argent", d.Blazon)
+    End Sub
+
+    <Fact>
+    Public Sub ClosingThePositionsPopupAddsNothing()
+        Dim d As New Designer("5")
+        d.ClickTagged("ChargeOptions", "2")
+        d.Labelled("IconArea", "Bezant").RaiseMouseLeftButtonUp()
         d.Click("ClosePopup2")
+        Assert.Equal(Visibility.Collapsed, d.Find(Of Canvas)("Popup2").Visibility)
+        Assert.Equal({"A shield azure"}, d.Blazons)
+        d.Click("DivisionLineSelect")
+        Assert.Equal(20.0, Canvas.GetTop(d.Find(Of Grid)("DivLineGrid")))
     End Sub
 
     <Fact>
