@@ -204,8 +204,7 @@ Namespace System.Windows.Controls.Primitives
             Dim oldValue As Double = _value
             _value = Math.Min(Math.Max(_requested, _minimum), _maximum)
             If _value <> oldValue Then
-                Dim newValue As Double = _value
-                Application.Deliver(Sub() RaiseEvent ValueChanged(Me, New RoutedPropertyChangedEventArgs(Of Double)(oldValue, newValue)))
+                Application.Deliver(Sub() RaiseEvent ValueChanged(Me, New RoutedPropertyChangedEventArgs(Of Double)()))
             End If
         End Sub
     End Class

@@ -126,8 +126,6 @@ Namespace System.Windows.Media
 
         Public Property ScaleX As Double = 1
         Public Property ScaleY As Double = 1
-        Public Property CenterX As Double
-        Public Property CenterY As Double
     End Class
 
     Public NotInheritable Class RotateTransform
@@ -194,7 +192,6 @@ Namespace System.Windows.Media
 
         Public Property Point As Point
         Public Property Size As Size
-        Public Property RotationAngle As Double
         Public Property IsLargeArc As Boolean
         Public Property SweepDirection As SweepDirection
     End Class
@@ -210,10 +207,7 @@ Namespace System.Windows.Media.Imaging
     Public NotInheritable Class BitmapImage
         Inherits BitmapSource
 
-        Public Property UriSource As Uri
-
         Public Sub New(ByVal uriSource As Uri)
-            Me.UriSource = uriSource
         End Sub
     End Class
 
@@ -221,12 +215,7 @@ Namespace System.Windows.Media.Imaging
     Public NotInheritable Class WriteableBitmap
         Inherits BitmapSource
 
-        Public ReadOnly Property PixelWidth As Integer
-        Public ReadOnly Property PixelHeight As Integer
-
         Public Sub New(ByVal pixelWidth As Integer, ByVal pixelHeight As Integer)
-            Me.PixelWidth = pixelWidth
-            Me.PixelHeight = pixelHeight
         End Sub
 
         Public Sub Render(ByVal element As UIElement, ByVal transform As Transform)

@@ -112,7 +112,6 @@ Namespace System.Windows
     End Structure
 
     Public NotInheritable Class FontWeights
-        Public Shared ReadOnly Property Normal As New FontWeight With {.Weight = 400}
         Public Shared ReadOnly Property Bold As New FontWeight With {.Weight = 700}
     End Class
 
@@ -138,14 +137,6 @@ Namespace System.Windows
 
     Public Class RoutedPropertyChangedEventArgs(Of T)
         Inherits RoutedEventArgs
-
-        Public ReadOnly Property OldValue As T
-        Public ReadOnly Property NewValue As T
-
-        Public Sub New(ByVal oldValue As T, ByVal newValue As T)
-            Me.OldValue = oldValue
-            Me.NewValue = newValue
-        End Sub
     End Class
 
     Public Delegate Sub RoutedPropertyChangedEventHandler(Of T)(ByVal sender As Object, ByVal e As RoutedPropertyChangedEventArgs(Of T))

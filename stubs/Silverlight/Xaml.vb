@@ -107,22 +107,16 @@ Namespace System.Windows
         End Function
     End Class
 
-    ''' <summary>"#AARRGGBB", "#RRGGBB", or a named colour.</summary>
+    ''' <summary>"#AARRGGBB", "#RRGGBB", or a colour name the XAML uses.</summary>
     Friend NotInheritable Class ColorConverter
         Inherits TextConverter
 
         Protected Overrides Function Parse(ByVal text As String) As Object
             Select Case text.ToLowerInvariant()
-                Case "white"
-                    text = "#FFFFFFFF"
-                Case "black"
-                    text = "#FF000000"
                 Case "yellow"
                     text = "#FFFFFF00"
                 Case "lime"
                     text = "#FF00FF00"
-                Case "transparent"
-                    text = "#00FFFFFF"
             End Select
             If Not text.StartsWith("#") Then Throw New FormatException("Unknown colour " & text)
             Dim argb As UInteger = UInteger.Parse(text.Substring(1), NumberStyles.HexNumber)
@@ -175,7 +169,8 @@ Namespace System.Windows
                     Case "C"c
                         figure.Segments.Add(New BezierSegment With {.Point1 = nextPoint(), .Point2 = nextPoint(), .Point3 = nextPoint()})
                     Case "A"c
-                        Dim arc As New ArcSegment With {.Size = New Size(number(), number()), .RotationAngle = number()}
+                        Dim arc As New ArcSegment With {.Size = New Size(number(), number())}
+                        number()
                         arc.IsLargeArc = number() <> 0
                         arc.SweepDirection = If(number() <> 0, SweepDirection.Clockwise, SweepDirection.Counterclockwise)
                         arc.Point = nextPoint()
