@@ -6,10 +6,6 @@ Imports ShieldDesigner
 ' J8 honourable ordinaries, J9 sub-ordinaries at positions, J10 paging the charge popup, J11 delete.
 Public Class ChargeTests
 
-    Private Shared Sub OpenChargeTool(ByVal d As Designer)
-        d.Find(Of Canvas)("AddOrdinary").Children.OfType(Of Canvas)().First().RaiseMouseLeftButtonUp()
-    End Sub
-
     ''' <summary>Charge group thumbnail ("1" crosses, "2" roundels), the named sample, then the position thumbnail.</summary>
     Private Shared Sub AddSubOrdinary(ByVal d As Designer, ByVal group As String, ByVal sample As String, ByVal position As Integer)
         d.ClickTagged("ChargeOptions", group)
@@ -25,7 +21,7 @@ Public Class ChargeTests
     Public Sub TheChargeToolPutsOnOneOrdinaryAndTidiesTheCharges()
         Dim d As New Designer("5", Saved.ShieldXml(0, Saved.SubOrdinary(Charge.SubOrdinaries.Roundel, 2, 5)))
         Assert.Equal("A shield azure three bezants", d.Blazon)
-        OpenChargeTool(d)
+        d.ClickTool("AddOrdinary")
         Assert.Equal(Visibility.Visible, d.Find(Of Canvas)("Popup1").Visibility)
         Assert.Equal("Add a Charge / Honourable Ordinary", Title(d))
         d.Tagged("IconArea", Charge.HonourableOrdinaries.Bend).RaiseMouseEnter()
@@ -34,7 +30,7 @@ Public Class ChargeTests
         Assert.Equal("A shield azure a bend gules", d.Blazon)
         Assert.Equal(Visibility.Collapsed, d.Find(Of Canvas)("Popup1").Visibility)
 
-        OpenChargeTool(d)
+        d.ClickTool("AddOrdinary")
         d.ClickTagged("IconArea", Charge.HonourableOrdinaries.Fess)
         Assert.Equal("A shield azure a fess gules", d.Blazon)
     End Sub
@@ -94,7 +90,7 @@ Public Class ChargeTests
     Public Sub ChangingTheDivisionTidiesChargesThatNoLongerFit()
         Dim d As New Designer("5", Saved.ShieldXml(Shield.FieldDivisions.PerPale, Saved.SubOrdinary(Charge.SubOrdinaries.Roundel, 19, 5)))
         Assert.Equal("A shield per pale azure and purpure two bezants", d.Blazon)
-        d.Find(Of Canvas)("AddFieldDivision").Children.OfType(Of Canvas)().First().RaiseMouseLeftButtonUp()
+        d.ClickTool("AddFieldDivision")
         d.ClickTagged("IconArea", Shield.FieldDivisions.PerFess)
         Assert.Equal("A shield per fess azure and purpure", d.Blazon)
     End Sub
@@ -102,7 +98,7 @@ Public Class ChargeTests
     <Fact>
     Public Sub MorePagesTheChargePopupInOrder()
         Dim d As New Designer("5")
-        OpenChargeTool(d)
+        d.ClickTool("AddOrdinary")
         d.Click("MoreOrdinaries")
         Assert.Equal("Add a Charge / Sub-ordinary / Crosses", Title(d))
         d.Click("MoreOrdinaries")
@@ -126,7 +122,7 @@ Public Class ChargeTests
         Dim d As New Designer("5", Saved.ShieldXml(0, Saved.Ordinary(Charge.HonourableOrdinaries.Bend, 1)))
         Assert.True(d.TopIsCharge())
         d.ShieldItems(True, 0).First().RaiseMouseLeftButtonUp()
-        d.Find(Of Canvas)("DeleteSelected").Children.OfType(Of Canvas)().First().RaiseMouseLeftButtonUp()
+        d.ClickTool("DeleteSelected")
         Assert.Equal("A shield azure", d.Blazon)
         Assert.False(d.TopIsCharge())
         Assert.Equal(Visibility.Collapsed, d.Find(Of Canvas)("DeleteSelected").Visibility)

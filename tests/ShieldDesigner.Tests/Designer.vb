@@ -58,6 +58,11 @@ Public Class Designer
         Find(Of Button)(buttonName).RaiseClick()
     End Sub
 
+    ''' <summary>Clicks the tool icon the page draws into the named canvas: AddFieldDivision, AddOrdinary or DeleteSelected.</summary>
+    Public Sub ClickTool(ByVal toolName As String)
+        Find(Of Canvas)(toolName).Children.OfType(Of Canvas)().First().RaiseMouseLeftButtonUp()
+    End Sub
+
     ''' <summary>Clicks the element in the named area whose Tag is tag.</summary>
     Public Sub ClickTagged(ByVal areaName As String, ByVal tag As Object)
         Tagged(areaName, tag).RaiseMouseLeftButtonUp()

@@ -10,14 +10,10 @@ Public Class DivisionTests
         Return d.Find(Of Canvas)("IconArea").Children.Cast(Of UIElement)().Count(Function(c) TypeOf CType(c, FrameworkElement).Tag Is Shield.FieldDivisions)
     End Function
 
-    Private Shared Sub OpenDivisionTool(ByVal d As Designer)
-        d.Find(Of Canvas)("AddFieldDivision").Children.OfType(Of Canvas)().First().RaiseMouseLeftButtonUp()
-    End Sub
-
     <Fact>
     Public Sub TheDivisionToolSetsTheDivision()
         Dim d As New Designer("2")
-        OpenDivisionTool(d)
+        d.ClickTool("AddFieldDivision")
         Assert.Equal(Visibility.Visible, d.Find(Of Canvas)("Popup1").Visibility)
         Assert.Equal(8, Divisions(d))
 
@@ -28,14 +24,14 @@ Public Class DivisionTests
         Assert.Equal(Visibility.Collapsed, d.Find(Of Canvas)("Popup1").Visibility)
 
         Dim full As New Designer("3")
-        OpenDivisionTool(full)
+        full.ClickTool("AddFieldDivision")
         Assert.Equal(12, Divisions(full))
     End Sub
 
     <Fact>
     Public Sub ClosingThePopupLeavesTheShieldAndFreesTheTools()
         Dim d As New Designer("5")
-        OpenDivisionTool(d)
+        d.ClickTool("AddFieldDivision")
         d.Click("DivisionLineSelect")
         Assert.Equal(460.0, Canvas.GetTop(d.Find(Of Grid)("DivLineGrid")))
         d.Click("ClosePopup1")

@@ -56,7 +56,7 @@ Public Class PageTests
         Assert.Equal(20.0, Canvas.GetTop(d.Find(Of Grid)("TinctureGrid")))
         Assert.Equal(485.0, Canvas.GetTop(d.Find(Of Grid)("OptionsSelection")))
 
-        d.Find(Of Canvas)("AddOrdinary").Children.OfType(Of Canvas)().First().RaiseMouseLeftButtonUp()
+        d.ClickTool("AddOrdinary")
         d.Click("OptionsSelect")
         Assert.Equal(485.0, Canvas.GetTop(d.Find(Of Grid)("OptionsSelection")))
     End Sub
