@@ -336,8 +336,9 @@ Partial Public Class Page
             Case Shield.LineTypes.Dovetailed
                 lobeWidth = CDbl((v_endpoint.X - v_startpoint.X))
                 ' Repeat count is the length in whole indents, rounded down to an even number. For
-                ' example, a length of 110 with an indent of 15 gives 7, then 6 lobes of 18.33
-                ' each. Below two indents the count is 0 and the loop adds nothing.
+                ' example, a length of 110 with an indent of 15 gives 7, then 6 widths of 18.33
+                ' each, drawn as 3 lobes of two widths. Below two indents the count is 0 and the
+                ' loop adds nothing.
                 numberOfLobes = Math.Floor(lobeWidth / m_dblEmbattledIndent)
                 If numberOfLobes Mod 2 = 1 Then
                     numberOfLobes = numberOfLobes - 1
@@ -347,7 +348,7 @@ Partial Public Class Page
                     'Draw an embattled line right to left starting at the 
                     'end point, and ending at the starting point.
                     embatLWidth = v_endpoint.X
-                    For i5 = 1 To numberOfLobes Step 1
+                    For i5 = 1 To CInt(numberOfLobes / 2) Step 1
                         If i5 > 1 Then
                             r_clipPath.addLineTo(embatLWidth + dEmbatLWidth / 4, v_startpoint.Y)
                         End If
@@ -360,7 +361,7 @@ Partial Public Class Page
                     'Draw an embattled line from the starting point using the 
                     'overHang style
                     createdEMB7 = v_startpoint.X
-                    For i_createdEMB = 1 To numberOfLobes Step 1
+                    For i_createdEMB = 1 To CInt(numberOfLobes / 2) Step 1
                         ' The first lobe skips the return to the base line, because the path
                         ' already starts on it.
                         If i_createdEMB > 1 Then
@@ -396,7 +397,7 @@ Partial Public Class Page
                     End If
 
                     l = v_endpoint.X
-                    For i = 1 To numberOfBulges
+                    For i = 1 To CInt(numberOfBulges / 2)
                         r_clipPath.addArcTo(New Point(l - dBulgeWidth * 2, v_startpoint.Y), _
                                 sw, dBulgeWidth)
                         l -= dBulgeWidth * 2
@@ -417,7 +418,7 @@ Partial Public Class Page
                     lastX = v_endpoint.X
                     r_clipPath.addLineTo(lastX - dToothWidth, v_startpoint.Y)
                     lastX -= dToothWidth
-                    For iTooth = 1 To numberOfTeeth - 1 Step 1
+                    For iTooth = 1 To CInt(numberOfTeeth / 2) - 1 Step 1
                         r_clipPath.addLineTo(lastX - dToothWidth, v_startpoint.Y)
                         r_clipPath.addLineTo(lastX, v_startpoint.Y - dToothDepth)
                         r_clipPath.addLineTo(lastX - dToothWidth, v_startpoint.Y - dToothDepth)
@@ -438,7 +439,7 @@ Partial Public Class Page
                 dIndentWidth = dIndentLineWidth / numberOfIndents
                 If v_bReverse = True Then
                     lastIX = v_endpoint.X
-                    For iIndent = 1 To numberOfIndents Step 1
+                    For iIndent = 1 To CInt(numberOfIndents / 2) Step 1
                         ' Indented points reach 2 × m_dblEmbattledIndent from the line, twice the
                         ' depth of the embattled and dovetailed patterns.
                         r_clipPath.addLineTo(lastIX - dIndentWidth, v_startpoint.Y - m_dblEmbattledIndent * 2)
@@ -457,7 +458,7 @@ Partial Public Class Page
                 If v_bReverse = True Then
                     'Draw an embattled line right to left starting at the end point
                     lastIX1 = v_endpoint.X
-                    For iBattle = 1 To numberofEMBArcs Step 1
+                    For iBattle = 1 To CInt(numberofEMBArcs / 2) Step 1
                         ' The first merlon skips the return to the base line, because the path
                         ' already starts on it.
                         If iBattle > 1 Then
@@ -472,7 +473,7 @@ Partial Public Class Page
                     'Draw an embattled line from the starting point using the 
                     'normal style
                     lastIX2 = v_startpoint.X
-                    For iBattle = 1 To numberofEMBArcs Step 1
+                    For iBattle = 1 To CInt(numberofEMBArcs / 2) Step 1
                         If iBattle > 1 Then
                             r_clipPath.addLineTo(lastIX2, v_startpoint.Y)
                         End If
@@ -533,6 +534,18 @@ Partial Public Class Page
         Dim rglyRightLineSweep As System.Windows.Media.SweepDirection
         Dim rglyRightLineCurveHeight As Double
         Dim i As Integer
+        Dim dIndent As Double = m_dblEmbattledIndent
+
+        ' A reversed indented, dovetailed, embattled or raguly side runs from v_endpoint back up to
+        ' v_startpoint: the two are swapped and the depth negated, so its steps run upward and
+        ' stand out to the left, as the reversed angled step does.
+        If v_bReverse = True And (v_linetype = Shield.LineTypes.Indented Or v_linetype = Shield.LineTypes.Dovetailed _
+                Or v_linetype = Shield.LineTypes.Embattled Or v_linetype = Shield.LineTypes.Ragully) Then
+            Dim p As Point = v_startpoint
+            v_startpoint = v_endpoint
+            v_endpoint = p
+            dIndent = -dIndent
+        End If
 
         Select Case v_linetype
             Case Shield.LineTypes.None
@@ -565,26 +578,24 @@ Partial Public Class Page
                     r_clipPath.addLineTo(v_startpoint.X + m_dblAngledIndent, v_startpoint.Y + dBevilledHalfHeight - m_dblAngledIndent)
                     r_clipPath.addLineTo(v_endpoint)
                 End If
-            ' Indented, dovetailed, embattled and raguly sides are always drawn top to bottom, and
-            ' v_bReverse is not read for them.
             Case Shield.LineTypes.Indented
                 indentLHeight = v_endpoint.Y - v_startpoint.Y
-                numberOfIndents = Math.Floor(CDbl(indentLHeight / m_dblEmbattledIndent))
+                numberOfIndents = Math.Floor(CDbl(indentLHeight / dIndent))
                 If numberOfIndents Mod 2 = 1 Then
                     numberOfIndents = numberOfIndents - 1
                 End If
                 dIndentHeight = indentLHeight / numberOfIndents
                 lastIY = v_startpoint.Y
-                For iIndent = 1 To numberOfIndents Step 1
-                    ' Points go right (+X) by 2 × m_dblEmbattledIndent. The dovetailed and
-                    ' embattled cases below step left instead.
-                    r_clipPath.addLineTo(v_startpoint.X + m_dblEmbattledIndent * 2, lastIY + dIndentHeight)
+                For iIndent = 1 To CInt(numberOfIndents / 2) Step 1
+                    ' Points go right (+X) by 2 × m_dblEmbattledIndent, left on a reversed side. The
+                    ' dovetailed and embattled cases below step the other way.
+                    r_clipPath.addLineTo(v_startpoint.X + dIndent * 2, lastIY + dIndentHeight)
                     r_clipPath.addLineTo(v_startpoint.X, lastIY + dIndentHeight * 2)
                     lastIY = lastIY + (dIndentHeight * 2)
                 Next
             Case Shield.LineTypes.Dovetailed
                 dovetailLHeight = v_endpoint.Y - v_startpoint.Y
-                numberOfDovetails = Math.Floor(CDbl(dovetailLHeight / m_dblEmbattledIndent))
+                numberOfDovetails = Math.Floor(CDbl(dovetailLHeight / dIndent))
                 If numberOfDovetails Mod 2 = 1 Then
                     numberOfDovetails = numberOfDovetails - 1
                 End If
@@ -592,18 +603,18 @@ Partial Public Class Page
                 'Draw an embattled line moving down using the overHang style
                 createdEMB3 = v_startpoint.Y
                 dOverhang = dDovetailHeight / 4
-                For i_createdEMB = 1 To numberOfDovetails Step 1
+                For i_createdEMB = 1 To CInt(numberOfDovetails / 2) Step 1
                     If i_createdEMB > 1 Then
                         r_clipPath.addLineTo(v_startpoint.X, createdEMB3 - dOverhang)
                     End If
                     r_clipPath.addLineTo(v_startpoint.X, createdEMB3 + dDovetailHeight + dOverhang)
-                    r_clipPath.addLineTo(v_startpoint.X - m_dblEmbattledIndent, createdEMB3 + dDovetailHeight - dOverhang)
-                    r_clipPath.addLineTo(v_startpoint.X - m_dblEmbattledIndent, createdEMB3 + dDovetailHeight * 2 + dOverhang)
+                    r_clipPath.addLineTo(v_startpoint.X - dIndent, createdEMB3 + dDovetailHeight - dOverhang)
+                    r_clipPath.addLineTo(v_startpoint.X - dIndent, createdEMB3 + dDovetailHeight * 2 + dOverhang)
                     createdEMB3 = createdEMB3 + (dDovetailHeight * 2)
                 Next
             Case Shield.LineTypes.Embattled
                 embatLWidth = v_endpoint.Y - v_startpoint.Y
-                numberofEMBArcs = Math.Floor(CDbl(embatLWidth / m_dblEmbattledIndent))
+                numberofEMBArcs = Math.Floor(CDbl(embatLWidth / dIndent))
                 If numberofEMBArcs Mod 2 = 1 Then
                     numberofEMBArcs = numberofEMBArcs - 1
                 End If
@@ -611,24 +622,24 @@ Partial Public Class Page
                 'Draw an embattled line from the starting point using the 
                 'normal style
                 createdEMB4 = v_startpoint.Y
-                For i2 = 1 To numberofEMBArcs Step 1
+                For i2 = 1 To CInt(numberofEMBArcs / 2) Step 1
                     If i2 > 1 Then
                         r_clipPath.addLineTo(v_startpoint.X, createdEMB4)
                     End If
                     r_clipPath.addLineTo(v_startpoint.X, createdEMB4 + dEmbatLWidth)
-                    r_clipPath.addLineTo(v_startpoint.X - m_dblEmbattledIndent, createdEMB4 + dEmbatLWidth)
-                    r_clipPath.addLineTo(v_startpoint.X - m_dblEmbattledIndent, createdEMB4 + dEmbatLWidth * 2)
+                    r_clipPath.addLineTo(v_startpoint.X - dIndent, createdEMB4 + dEmbatLWidth)
+                    r_clipPath.addLineTo(v_startpoint.X - dIndent, createdEMB4 + dEmbatLWidth * 2)
                     createdEMB4 = createdEMB4 + (dEmbatLWidth * 2)
                 Next i2
             Case Shield.LineTypes.Ragully
                 dragonTeethLWidth = v_endpoint.Y - v_startpoint.Y
-                dToothDepth = 20
+                dToothDepth = 20 * Math.Sign(dIndent)
                 evenRightLineParts2 = Math.Floor(CDbl(dragonTeethLWidth / dToothDepth))
                 If evenRightLineParts2 Mod 2 = 1 Then
                     evenRightLineParts2 = evenRightLineParts2 - 1
                 End If
                 dLWidth = CDbl(dragonTeethLWidth / evenRightLineParts2)
-                'draw the pts from the top down
+                'draw the pts from the top down, or from the bottom up when reversed
                 lastIY2 = v_startpoint.Y
                 ' The count is even, so halving is exact. Each pass covers two steps, so the teeth
                 ' span the full height before the final line to v_endpoint.
@@ -636,7 +647,7 @@ Partial Public Class Page
                     If i_createdEMB2 > 1 Then
                         r_clipPath.addLineTo(v_startpoint.X, lastIY2)
                     End If
-                    ' Raguly teeth stand 20 units to the right.
+                    ' Raguly teeth stand 20 units to the right, to the left on a reversed side.
                     r_clipPath.addLineTo(v_startpoint.X + dToothDepth, lastIY2 + dLWidth)
                     r_clipPath.addLineTo(v_startpoint.X + dToothDepth, lastIY2 + dLWidth * 2)
                     r_clipPath.addLineTo(v_startpoint.X, lastIY2 + dLWidth)
@@ -661,7 +672,7 @@ Partial Public Class Page
                     End If
 
                     rglyRightLineCurveHeight = v_startpoint.Y
-                    For i = 1 To iInvectedLineArcs Step 1
+                    For i = 1 To CInt(iInvectedLineArcs / 2) Step 1
                         ' The radius equals dPcsHt and each endpoint is 2 × dPcsHt lower, so every
                         ' arc is a half circle.
                         r_clipPath.addArcTo(New Point(v_startpoint.X, rglyRightLineCurveHeight + dPcsHt * 2), _

@@ -51,6 +51,21 @@ Public Class DivisionTests
     End Sub
 
     <Fact>
+    Public Sub EachPartitionLineEndsAtTheCornerOfItsPart()
+        For Each division As Shield.FieldDivisions In {Shield.FieldDivisions.PerPale, Shield.FieldDivisions.PerFess}
+            Dim d As New Designer("5", Saved.ShieldXml(division))
+            For Each line As Shield.LineTypes In {Shield.LineTypes.Embattled, Shield.LineTypes.Dovetailed, Shield.LineTypes.Indented, Shield.LineTypes.Engrailed, Shield.LineTypes.Ragully}
+                d.ClickTagged("DivisionLinesArea", line)
+                Dim part As Shapes.Rectangle = CType(d.ShieldItems(False, 1).Last(), Shapes.Rectangle)
+                Dim points = CType(part.Clip, Media.PathGeometry).Figures.Single().Segments.Select(Function(s) If(TypeOf s Is Media.ArcSegment, CType(s, Media.ArcSegment).Point, CType(s, Media.LineSegment).Point))
+                ' Within the part, give or take the depth of the line's pattern.
+                Assert.All(points, Sub(p) Assert.InRange(p.X, -40.0, part.Width + 40.0))
+                Assert.All(points, Sub(p) Assert.InRange(p.Y, -40.0, part.Height + 40.0))
+            Next
+        Next
+    End Sub
+
+    <Fact>
     Public Sub OtherDivisionsShowTheNoteInsteadOfLines()
         Dim d As New Designer("5", Saved.ShieldXml(Shield.FieldDivisions.PerBend))
         Dim note As TextBlock = Assert.IsType(Of TextBlock)(Assert.Single(d.Find(Of Canvas)("DivisionLinesArea").Children))
