@@ -92,8 +92,8 @@ Public Class Shield
     End Function
 
     ''' <summary>
-    ''' Swaps zOrder with the nearest lower live charge, so the charge moves back one step. A charge
-    ''' at zOrder 0, or with no live charge below it, is left as is.
+    ''' Swaps zOrder with the nearest lower live charge of the same parent, so the charge moves back
+    ''' one step. A charge at zOrder 0, or with no live charge below it, is left as is.
     ''' </summary>
     Public Sub MoveChargeBehind(ByVal chargeIndex As Integer)
         Dim currZorder As Integer
@@ -109,8 +109,8 @@ Public Class Shield
     End Sub
 
     ''' <summary>
-    ''' Finds the live charge with the highest zOrder below currZOrder. Returns False with
-    ''' chargeFound set to -1 when there is none.
+    ''' Finds the live charge of this parent with the highest zOrder below currZOrder. Returns False
+    ''' with chargeFound set to -1 when there is none.
     ''' </summary>
     Public Function FindPrevZOrderCharge(ByVal parent As Integer, ByVal currZOrder As Integer, ByRef chargeFound As Integer) As Boolean
         Dim i As Integer
@@ -123,7 +123,7 @@ Public Class Shield
 
         For i = 0 To Me.ChargeCount - 1
             Dim currCharge As Charge = Me.GetCharge(i)
-            If Not currCharge.Deleted And currCharge.zOrder < currZOrder And currCharge.zOrder > chargeZOrder Then
+            If Not currCharge.Deleted And currCharge.Parent = parent And currCharge.zOrder < currZOrder And currCharge.zOrder > chargeZOrder Then
                 chargeZOrder = currCharge.zOrder
                 chargeFound = i
                 success = True
@@ -133,8 +133,8 @@ Public Class Shield
     End Function
 
     ''' <summary>
-    ''' Finds the live charge with the lowest zOrder above currZOrder. A zOrder of 9999 or more is
-    ''' never found.
+    ''' Finds the live charge of this parent with the lowest zOrder above currZOrder. A zOrder of
+    ''' 9999 or more is never found.
     ''' </summary>
     Public Function FindNextZOrderCharge(ByVal parent As Integer, ByVal currZOrder As Integer, ByRef chargeFound As Integer) As Boolean
         Dim i As Integer
@@ -147,7 +147,7 @@ Public Class Shield
 
         For i = 0 To Me.ChargeCount - 1
             Dim currCharge As Charge = Me.GetCharge(i)
-            If Not currCharge.Deleted And currCharge.zOrder > currZOrder And currCharge.zOrder < chargeZOrder Then
+            If Not currCharge.Deleted And currCharge.Parent = parent And currCharge.zOrder > currZOrder And currCharge.zOrder < chargeZOrder Then
                 chargeZOrder = currCharge.zOrder
                 chargeFound = i
                 success = True

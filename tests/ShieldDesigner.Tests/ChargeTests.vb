@@ -118,6 +118,22 @@ Public Class ChargeTests
     End Sub
 
     <Fact>
+    Public Sub AChargeStepsBehindAmongChargesOfItsOwnParent()
+        Dim s As New Shield()
+        Dim first As Integer = s.AddHonourableOrdinary(Charge.HonourableOrdinaries.Bend, 0)
+        s.GetCharge(s.AddHonourableOrdinary(Charge.HonourableOrdinaries.Fess, 0)).Deleted = True
+        Dim last As Integer = s.AddHonourableOrdinary(Charge.HonourableOrdinaries.Pale, 0)
+        s.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 5, 1)
+        Dim other As Integer = s.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 6, 1)
+        Dim found As Integer
+        Assert.True(s.FindNextZOrderCharge(0, 0, found))
+        Assert.Equal(last, found)
+
+        s.MoveChargeBehind(last)
+        Assert.Equal({0, 2, 1}, {s.GetCharge(last).zOrder, s.GetCharge(first).zOrder, s.GetCharge(other).zOrder})
+    End Sub
+
+    <Fact>
     Public Sub TheDeleteToolTakesTheSelectedChargeOff()
         Dim d As New Designer("5", Saved.ShieldXml(0, Saved.Ordinary(Charge.HonourableOrdinaries.Bend, 1)))
         Assert.True(d.TopIsCharge())
