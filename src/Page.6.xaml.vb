@@ -187,8 +187,8 @@ Partial Public Class Page
         AddHandler theShieldBox.MouseLeftButtonUp, AddressOf SetItemAreaColour
         furObjCanv.Children.Add(theShieldBox)
         ' Counter-potent is split over two lines, at 150 and 165, to fit the column width.
-        furObjCanv.Children.Add(tbCentredText("Counter", 150.0, 10.0, 50.0))
-        furObjCanv.Children.Add(tbCentredText("Potent", 165.0, 10.0, 50.0))
+        furObjCanv.Children.Add(tbCentredText("Counter", 150.0, 5.0, 50.0))
+        furObjCanv.Children.Add(tbCentredText("Potent", 165.0, 5.0, 50.0))
 
         theShield(1).SetFillType(ChargeFill.FillTypes.Tincture, ChargeFill.BaseTinctures.vair, ChargeFill.BaseTinctures.Sable)
         theShieldBox = SmallShield(theShield, 100.0, 60.0)
@@ -196,7 +196,7 @@ Partial Public Class Page
         theShieldBox.Cursor = Cursors.Hand
         AddHandler theShieldBox.MouseLeftButtonUp, AddressOf SetItemAreaColour
         furObjCanv.Children.Add(theShieldBox)
-        furObjCanv.Children.Add(tbCentredText("Vair", 150.0, 50.0, 50.0))
+        furObjCanv.Children.Add(tbCentredText("Vair", 150.0, 55.0, 50.0))
 
 
         FurArea.Children.Add(furObjCanv)
@@ -335,14 +335,13 @@ Partial Public Class Page
         Select Case m_selectedScreenItem.areaType
             Case utils.ScreenAreaTypes.Charge
                 Dim mc As Charge = m_theShield.GetCharge(m_selectedScreenItem.itemNum)
-                ' The fill type is always written to Fill1. Fill2 only ever receives the tincture
-                ' values.
-                mc.Fill1.FillType = v_chargefill.FillType
-
+                ' The fill type and tinctures go to the fill the selected area shows.
                 If m_selectedScreenItem.fillNum = 1 Then
+                    mc.Fill1.FillType = v_chargefill.FillType
                     mc.Fill1.TinctureValue1 = v_chargefill.TinctureValue1
                     mc.Fill1.TinctureValue2 = v_chargefill.TinctureValue2
                 Else
+                    mc.Fill2.FillType = v_chargefill.FillType
                     mc.Fill2.TinctureValue1 = v_chargefill.TinctureValue1
                     mc.Fill2.TinctureValue2 = v_chargefill.TinctureValue2
                 End If

@@ -415,10 +415,10 @@ Partial Public Class Page
             v_left = v_rect.l + (v_w * v_iDiv)
 
             If (v_iDiv Mod 2) = 0 Then
-                cnvsTarget.Children.Add(DivisionRectangle(v_rect.l, v_left, v_rect.w, v_rect.h, _
+                cnvsTarget.Children.Add(DivisionRectangle(v_rect.t, v_left, v_rect.w, v_rect.h, _
                                          v_FieldColour1, utils.ScreenAreaTypes.DivisionOfField, 1, 1, ChargeFill.FillTransform.None))
             Else
-                cnvsTarget.Children.Add(DivisionRectangle(v_rect.l, v_left, v_rect.w, v_rect.h, _
+                cnvsTarget.Children.Add(DivisionRectangle(v_rect.t, v_left, v_rect.w, v_rect.h, _
                                          v_FieldColour2, utils.ScreenAreaTypes.DivisionOfField, 2, 1, ChargeFill.FillTransform.None))
             End If
 
