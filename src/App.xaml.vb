@@ -96,9 +96,10 @@ Partial Public Class App
 
             Dim errorMsg As String = e.ExceptionObject.Message + e.ExceptionObject.StackTrace
 
-            ' Double quotes become single quotes and CRLF becomes the two characters \n, so the
-            ' text fits inside the double-quoted script string below.
-            errorMsg = errorMsg.Replace(""""c, "'"c).Replace(ControlChars.CrLf, "\n")
+            ' Backslashes are doubled, double quotes become single quotes and each line break
+            ' (CRLF, LF or CR) becomes the two characters \n, so the text fits inside the
+            ' double-quoted script string below.
+            errorMsg = errorMsg.Replace("\", "\\").Replace(""""c, "'"c).Replace(ControlChars.CrLf, "\n").Replace(ControlChars.Lf, "\n").Replace(ControlChars.Cr, "\n")
 
             System.Windows.Browser.HtmlPage.Window.Eval("throw new Error(""Unhandled Error in Silverlight 2 Application " + errorMsg + """);")
 

@@ -139,7 +139,7 @@ Public Class ChargeFill
             Case BaseTinctures.Potent
                 res = "potent"
             Case BaseTinctures.CounterPotent
-                res = "counter Potent"
+                res = "counter potent"
 
             Case BaseTinctures.vair
                 res = "vair"

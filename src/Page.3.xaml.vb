@@ -76,9 +76,8 @@ Partial Public Class Page
         End Select
     End Sub
     ''' <summary>
-    ''' Uses the same bars as DrawTheCross, but the top, bottom and right arms are widened by 2. The
-    ''' path then runs round the central square in the opposite direction, which leaves the centre
-    ''' open.
+    ''' Uses the same bars as DrawTheCross, but all four arms are widened by 2. The path then runs
+    ''' round the central square in the opposite direction, which leaves the centre open.
     ''' </summary>
     Private Sub DrawTheCrossPierced(ByRef cnvsTarget As Canvas, v_rectType As utils.RectTypes, v_chargeFill As ChargeFill, v_iChargeIndex As Integer)
         ' Pierced Cross
@@ -100,7 +99,9 @@ Partial Public Class Page
         clip.addLineTo(fBarLeft - 2, rect.h)
         clip.addLineTo(fBarLeft - 2, fBarTop + fBarHeight + 2)
         clip.addLineTo(0, fBarTop + fBarHeight + 2)
-        clip.addLineTo(0, fBarTop)
+        clip.addLineTo(0, fBarTop - 2)
+        clip.addLineTo(fBarLeft - 2, fBarTop - 2)
+        clip.addLineTo(fBarLeft - 2, fBarTop)
         clip.addLineTo(fBarLeft, fBarTop)
         clip.addLineTo(fBarLeft, fBarTop + fBarHeight)
         clip.addLineTo(fBarLeft + fBarWidth, fBarTop + fBarHeight)

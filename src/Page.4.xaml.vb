@@ -336,7 +336,7 @@ Partial Public Class Page
             ' template becomes "%c", i.e. the bare name.
             foundPos = GetChargeBlazon.IndexOf("%c")
             If foundPos >= 0 Then
-                If foundPos = 1 Then
+                If foundPos = 0 Then
                     GetChargeBlazon = v_oCharge.GetChargeName(False) & GetChargeBlazon.Substring(2)
                 Else
                     ' Example: template "three %p in fess"... through this branch, "on a %c" gives
@@ -346,7 +346,7 @@ Partial Public Class Page
             Else
                 foundPos = GetChargeBlazon.IndexOf("%p")
                 If foundPos >= 0 Then
-                    If foundPos = 1 Then
+                    If foundPos = 0 Then
                         GetChargeBlazon = v_oCharge.GetChargeNamePlural & GetChargeBlazon.Substring(2)
                     Else
                         GetChargeBlazon = GetChargeBlazon.Substring(0, foundPos) & v_oCharge.GetChargeNamePlural & GetChargeBlazon.Substring(foundPos + 2)

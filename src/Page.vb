@@ -351,8 +351,10 @@ Partial Public Class Page
         ReDim m_oaChargePosGroups(0)
 
         Dim iCount As Integer = 0
-        Dim xmlreader = Xml.XmlReader.Create("ChargePos.Xml")
-        Dim xmlDoc As XDocument = XDocument.Load(xmlreader, LoadOptions.None)
+        Dim xmlDoc As XDocument
+        Using xmlreader = Xml.XmlReader.Create("ChargePos.Xml")
+            xmlDoc = XDocument.Load(xmlreader, LoadOptions.None)
+        End Using
 
         ' The root element must be ChargePosGroup. Every child is read as a group whatever its
         ' name.
