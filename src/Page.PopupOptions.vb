@@ -22,8 +22,8 @@ Partial Public Class Page
         'This includes: No division, per bend, per bend sinister
         '              per fess, per pale, quarterly
         Dim LHshield As New Shield  'Thumbnail setup lets you change the screen size easily
-        Dim SmallShieldLeft As Double = 10
-        Dim TextLeft As Double = SmallShieldLeft + 50
+        Dim SmallShieldTop As Double = 10
+        Dim TextTop As Double = SmallShieldTop + 50
         Dim cnvSmallShield As Canvas
 
         ' Called before the thumbnails are built so the rest of the screen is disabled while the
@@ -44,9 +44,9 @@ Partial Public Class Page
 
         'No Division of the Field
         LHshield.DivisionOfField = Shield.FieldDivisions.None
-        ' Thumbnails sit in columns 90 apart, with tops at 10, 70, 130 and 190 (60 apart). Labels
-        ' start 50 to the right of the shield and 5 higher.
-        cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, 10)
+        ' Thumbnails sit in rows 90 apart, with lefts at 10, 70, 130 and 190 (60 apart). Labels
+        ' start 50 below the shield and 5 further left.
+        cnvSmallShield = SmallShield(LHshield, SmallShieldTop, 10)
         ' The Tag holds the FieldDivisions value. SetFieldDivision and SetDivisionHelpText read it
         ' back, so every thumbnail needs its Tag set.
         cnvSmallShield.Tag = Shield.FieldDivisions.None
@@ -54,133 +54,132 @@ Partial Public Class Page
         AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf SetFieldDivision
         AddHandler cnvSmallShield.MouseEnter, AddressOf SetDivisionHelpText
         IconArea.Children.Add(cnvSmallShield)
-        IconArea.Children.Add(tbCentredText("None", TextLeft, 5, 40))
+        IconArea.Children.Add(tbCentredText("None", TextTop, 5, 40))
 
         'Per Bend Division of the Field
         LHshield.DivisionOfField = Shield.FieldDivisions.PerBend
-        cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, 70)
+        cnvSmallShield = SmallShield(LHshield, SmallShieldTop, 70)
         cnvSmallShield.Tag = Shield.FieldDivisions.PerBend
         cnvSmallShield.Cursor = Cursors.Hand
         AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf SetFieldDivision
         AddHandler cnvSmallShield.MouseEnter, AddressOf SetDivisionHelpText
         IconArea.Children.Add(cnvSmallShield)
-        IconArea.Children.Add(tbCentredText("Per Bend", TextLeft, 60, 40))
+        IconArea.Children.Add(tbCentredText("Per Bend", TextTop, 60, 40))
 
 
         'Per Bend Sinister Division of the Field
         LHshield.DivisionOfField = Shield.FieldDivisions.PerBendSinister
-        cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, 130)
+        cnvSmallShield = SmallShield(LHshield, SmallShieldTop, 130)
         cnvSmallShield.Tag = Shield.FieldDivisions.PerBendSinister
         cnvSmallShield.Cursor = Cursors.Hand
         AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf SetFieldDivision
         AddHandler cnvSmallShield.MouseEnter, AddressOf SetDivisionHelpText
         IconArea.Children.Add(cnvSmallShield)
-        ' Two-word names are split over two text blocks. The second block is shifted 15 to the
-        ' right.
-        IconArea.Children.Add(tbCentredText("Per Bend", TextLeft, 120, 40))
-        IconArea.Children.Add(tbCentredText("Sinister", TextLeft + 15, 120, 40))
+        ' Two-word names are split over two text blocks. The second block is shifted 15 down.
+        IconArea.Children.Add(tbCentredText("Per Bend", TextTop, 120, 40))
+        IconArea.Children.Add(tbCentredText("Sinister", TextTop + 15, 120, 40))
 
         'Per Pale Division of the Field
         LHshield.DivisionOfField = Shield.FieldDivisions.PerPale
-        cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, 190)
+        cnvSmallShield = SmallShield(LHshield, SmallShieldTop, 190)
         cnvSmallShield.Tag = Shield.FieldDivisions.PerPale
         cnvSmallShield.Cursor = Cursors.Hand
         AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf SetFieldDivision
         AddHandler cnvSmallShield.MouseEnter, AddressOf SetDivisionHelpText
         IconArea.Children.Add(cnvSmallShield)
-        IconArea.Children.Add(tbCentredText("Per Pale", TextLeft, 180, 40))
+        IconArea.Children.Add(tbCentredText("Per Pale", TextTop, 180, 40))
 
-        ' Moves to the second column: 10 to 100 for shields and 60 to 150 for labels.
-        SmallShieldLeft += 90
-        TextLeft += 90
+        ' Moves to the second row: 10 to 100 for shields and 60 to 150 for labels.
+        SmallShieldTop += 90
+        TextTop += 90
 
         'Per Fess Division of the Field
         LHshield.DivisionOfField = Shield.FieldDivisions.PerFess
-        cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, 10)
+        cnvSmallShield = SmallShield(LHshield, SmallShieldTop, 10)
         cnvSmallShield.Tag = Shield.FieldDivisions.PerFess
         cnvSmallShield.Cursor = Cursors.Hand
         AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf SetFieldDivision
         AddHandler cnvSmallShield.MouseEnter, AddressOf SetDivisionHelpText
         IconArea.Children.Add(cnvSmallShield)
-        IconArea.Children.Add(tbCentredText("Per Fess", TextLeft, 5, 40))
+        IconArea.Children.Add(tbCentredText("Per Fess", TextTop, 5, 40))
 
         'Quarterly Division of the Field
         LHshield.DivisionOfField = Shield.FieldDivisions.Quarterly
-        cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, 70)
+        cnvSmallShield = SmallShield(LHshield, SmallShieldTop, 70)
         cnvSmallShield.Tag = Shield.FieldDivisions.Quarterly
         cnvSmallShield.Cursor = Cursors.Hand
         AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf SetFieldDivision
         AddHandler cnvSmallShield.MouseEnter, AddressOf SetDivisionHelpText
         IconArea.Children.Add(cnvSmallShield)
-        IconArea.Children.Add(tbCentredText("Per Cross", TextLeft, 60, 40))
-        IconArea.Children.Add(tbCentredText("Quarterly", TextLeft + 15, 60, 40))
+        IconArea.Children.Add(tbCentredText("Per Cross", TextTop, 60, 40))
+        IconArea.Children.Add(tbCentredText("Quarterly", TextTop + 15, 60, 40))
 
         'Per Cheveron Division of the Field
         LHshield.DivisionOfField = Shield.FieldDivisions.PerCheveron
-        cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, 130)
+        cnvSmallShield = SmallShield(LHshield, SmallShieldTop, 130)
         cnvSmallShield.Tag = Shield.FieldDivisions.PerCheveron
         cnvSmallShield.Cursor = Cursors.Hand
         AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf SetFieldDivision
         AddHandler cnvSmallShield.MouseEnter, AddressOf SetDivisionHelpText
         IconArea.Children.Add(cnvSmallShield)
-        IconArea.Children.Add(tbCentredText("Per", TextLeft, 120, 40))
-        IconArea.Children.Add(tbCentredText("Cheveron", TextLeft + 15, 120, 40))
+        IconArea.Children.Add(tbCentredText("Per", TextTop, 120, 40))
+        IconArea.Children.Add(tbCentredText("Cheveron", TextTop + 15, 120, 40))
 
         'Per Saltire Division of the Field
         LHshield.DivisionOfField = Shield.FieldDivisions.PerSaltire
-        cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, 190)
+        cnvSmallShield = SmallShield(LHshield, SmallShieldTop, 190)
         cnvSmallShield.Tag = Shield.FieldDivisions.PerSaltire
         cnvSmallShield.Cursor = Cursors.Hand
         AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf SetFieldDivision
         AddHandler cnvSmallShield.MouseEnter, AddressOf SetDivisionHelpText
         IconArea.Children.Add(cnvSmallShield)
-        IconArea.Children.Add(tbCentredText("Per Saltire", TextLeft, 180, 40))
+        IconArea.Children.Add(tbCentredText("Per Saltire", TextTop, 180, 40))
 
-        ' The third column (Barry, Gyronny, Paly, Bendy) appears only when m_iShieldMode is above
+        ' The third row (Barry, Gyronny, Paly, Bendy) appears only when m_iShieldMode is above
         ' 2. Lower modes get eight options.
         If m_iShieldMode > 2 Then
-            SmallShieldLeft += 90
-            TextLeft += 90
+            SmallShieldTop += 90
+            TextTop += 90
 
             'Barry Division of the Field
             LHshield.DivisionOfField = Shield.FieldDivisions.Barry
-            cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, 10)
+            cnvSmallShield = SmallShield(LHshield, SmallShieldTop, 10)
             cnvSmallShield.Tag = Shield.FieldDivisions.Barry
             cnvSmallShield.Cursor = Cursors.Hand
             AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf SetFieldDivision
             AddHandler cnvSmallShield.MouseEnter, AddressOf SetDivisionHelpText
             IconArea.Children.Add(cnvSmallShield)
-            IconArea.Children.Add(tbCentredText("Barry", TextLeft, 5, 40))
+            IconArea.Children.Add(tbCentredText("Barry", TextTop, 5, 40))
 
             'Per Gyronny Division of the Field
             LHshield.DivisionOfField = Shield.FieldDivisions.Gyronny
-            cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, 70)
+            cnvSmallShield = SmallShield(LHshield, SmallShieldTop, 70)
             cnvSmallShield.Tag = Shield.FieldDivisions.Gyronny
             cnvSmallShield.Cursor = Cursors.Hand
             AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf SetFieldDivision
             AddHandler cnvSmallShield.MouseEnter, AddressOf SetDivisionHelpText
             IconArea.Children.Add(cnvSmallShield)
-            IconArea.Children.Add(tbCentredText("Gyronny", TextLeft, 60, 40))
+            IconArea.Children.Add(tbCentredText("Gyronny", TextTop, 60, 40))
 
             'Paly Division of the Field
             LHshield.DivisionOfField = Shield.FieldDivisions.Paly
-            cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, 130)
+            cnvSmallShield = SmallShield(LHshield, SmallShieldTop, 130)
             cnvSmallShield.Tag = Shield.FieldDivisions.Paly
             cnvSmallShield.Cursor = Cursors.Hand
             AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf SetFieldDivision
             AddHandler cnvSmallShield.MouseEnter, AddressOf SetDivisionHelpText
             IconArea.Children.Add(cnvSmallShield)
-            IconArea.Children.Add(tbCentredText("Paly", TextLeft, 130, 40))
+            IconArea.Children.Add(tbCentredText("Paly", TextTop, 130, 40))
 
             'Bendy Division of the Field
             LHshield.DivisionOfField = Shield.FieldDivisions.Bendy
-            cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, 190)
+            cnvSmallShield = SmallShield(LHshield, SmallShieldTop, 190)
             cnvSmallShield.Tag = Shield.FieldDivisions.Bendy
             cnvSmallShield.Cursor = Cursors.Hand
             AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf SetFieldDivision
             AddHandler cnvSmallShield.MouseEnter, AddressOf SetDivisionHelpText
             IconArea.Children.Add(cnvSmallShield)
-            IconArea.Children.Add(tbCentredText("Bendy", TextLeft, 190, 40))
+            IconArea.Children.Add(tbCentredText("Bendy", TextTop, 190, 40))
         End If
 
         ' This is the default help text. Hovering a thumbnail replaces it through
@@ -347,9 +346,9 @@ Partial Public Class Page
     Private Sub ShowChargeOptions()
 
         Dim LHshield As New Shield  'Thumbnail setup lets you change the screen size easily
-        Dim SmallShieldLeft As Double = 40
-        Dim TextLeft As Double = SmallShieldLeft + 45
-        Dim SmallShieldTop As Double = 45
+        Dim SmallShieldTop As Double = 40
+        Dim TextTop As Double = SmallShieldTop + 45
+        Dim SmallShieldLeft As Double = 45
         Dim cnvSmallShield As Canvas
 
         RHOptionArea.Visibility = Windows.Visibility.Visible
@@ -365,15 +364,15 @@ Partial Public Class Page
         'Honourable Ordinaries - for simplicity bring up option menu once per charge group
         LHshield.AddHonourableOrdinary(Charge.HonourableOrdinaries.Pale, -1)
 
-        cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, SmallShieldTop)
+        cnvSmallShield = SmallShield(LHshield, SmallShieldTop, SmallShieldLeft)
         ' Group numbers are stored as strings "0", "1" and "2". Whatever reads the Tag must expect
         ' a string, not an Integer.
         cnvSmallShield.Tag = "0"
         cnvSmallShield.Cursor = Cursors.Hand
         AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf ChangeChargeOptions
         ChargeOptions.Children.Add(cnvSmallShield)
-        ChargeOptions.Children.Add(tbCentredText("Honourable", TextLeft, SmallShieldTop - 10, 40))
-        ChargeOptions.Children.Add(tbCentredText("Ordinaries", TextLeft + 10, SmallShieldTop - 9, 40))
+        ChargeOptions.Children.Add(tbCentredText("Honourable", TextTop, SmallShieldLeft - 10, 40))
+        ChargeOptions.Children.Add(tbCentredText("Ordinaries", TextTop + 10, SmallShieldLeft - 9, 40))
 
         ' Modes below 5 offer only the honourable ordinaries group. Every later group is skipped
         ' by this early exit.
@@ -382,24 +381,23 @@ Partial Public Class Page
         End If
 
         'Sub-Ordinaries - Make it easy to show 1 subordinary per screen option
-        SmallShieldLeft += 90
-        ' The label stays 45 to the right of its shield because both positions move by the same
-        ' step.
-        TextLeft += 90
+        SmallShieldTop += 90
+        ' The label stays 45 below its shield because both positions move by the same step.
+        TextTop += 90
         ' The same sample shield is reused, so it is cleared to show only this group's charge.
         LHshield.ClearCharges()
 
         LHshield.AddSubOrdinary(Charge.SubOrdinaries.GreekCross, 1, -1, ChargeFill.BaseTinctures.Argent)
-        cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, SmallShieldTop)
+        cnvSmallShield = SmallShield(LHshield, SmallShieldTop, SmallShieldLeft)
         cnvSmallShield.Tag = "1"
         cnvSmallShield.Cursor = Cursors.Hand
         AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf ChangeChargeOptions
         ChargeOptions.Children.Add(cnvSmallShield)
-        ChargeOptions.Children.Add(tbCentredText("Crosses", TextLeft, SmallShieldTop - 2, 40))
+        ChargeOptions.Children.Add(tbCentredText("Crosses", TextTop, SmallShieldLeft - 2, 40))
 
         'Sub-Ordinaries - Make it easy to show 1 subordinary per screen option
-        SmallShieldLeft += 80
-        TextLeft += 80
+        SmallShieldTop += 80
+        TextTop += 80
         LHshield.ClearCharges()
 
         ' AddSubOrdinary returns the new charge's number, which GetCharge uses to restyle the
@@ -407,12 +405,12 @@ Partial Public Class Page
         Dim iCharge As Integer = LHshield.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
         ' Argent is replaced with Gold after the roundel is created.
         LHshield.GetCharge(iCharge).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Gold
-        cnvSmallShield = SmallShield(LHshield, SmallShieldLeft, SmallShieldTop)
+        cnvSmallShield = SmallShield(LHshield, SmallShieldTop, SmallShieldLeft)
         cnvSmallShield.Tag = "2"
         cnvSmallShield.Cursor = Cursors.Hand
         AddHandler cnvSmallShield.MouseLeftButtonUp, AddressOf ChangeChargeOptions
         ChargeOptions.Children.Add(cnvSmallShield)
-        ChargeOptions.Children.Add(tbCentredText("Roundels", TextLeft, SmallShieldTop - 4, 40))
+        ChargeOptions.Children.Add(tbCentredText("Roundels", TextTop, SmallShieldLeft - 4, 40))
 
     End Sub
 

@@ -41,11 +41,11 @@ Partial Public Class Page
 
 
         Dim iSelected As Integer
-        Dim dXLength As Double = 0.0
-        ' Each label is placed 45 past its shield along the axis that dXLength steps. Both keep
-        ' the shield's other coordinate (10, 70, 130 or 190), so the gap stays 60. For example,
-        ' the third column has its shield at 160 and its labels at 205.
-        Dim dXLabelLength As Double = dXLength + 45.0
+        Dim dShieldTop As Double = 0.0
+        ' Each label is placed 45 below its shield, at the shield's left (10, 70, 130 or 190), so
+        ' the samples of a row stand 60 apart. For example, the third row has its shields at top
+        ' 160 and its labels at 205.
+        Dim dLabelTop As Double = dShieldTop + 45.0
 
 
         ' Options are disabled before any sample is built. ShowChargeOptions is called at the end,
@@ -70,7 +70,7 @@ Partial Public Class Page
 
                 ' Pale
                 shdTemp.AddHonourableOrdinary(Charge.HonourableOrdinaries.Pale, -1)
-                cnvasShield = SmallShield(shdTemp, dXLength, 10)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 10)
                 cnvasShield.Tag = Charge.HonourableOrdinaries.Pale
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf SetHonourableOrdinary
@@ -78,7 +78,7 @@ Partial Public Class Page
                 ' samples respond to clicks alone, which matches the help text each page sets.
                 AddHandler cnvasShield.MouseEnter, AddressOf SetHonourableOrdinaryHelpText
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Pale", dXLabelLength, 10.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Pale", dLabelTop, 10.0, 40.0))
                 ' shdTemp is reused for every sample, so its charges are cleared before the next
                 ' one is added. Without this, a sample could also show the charges added for the
                 ' samples before it.
@@ -86,112 +86,111 @@ Partial Public Class Page
 
                 ' Fess
                 shdTemp.AddHonourableOrdinary(Charge.HonourableOrdinaries.Fess, -1)
-                cnvasShield = SmallShield(shdTemp, dXLength, 70)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 70)
                 cnvasShield.Tag = Charge.HonourableOrdinaries.Fess
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf SetHonourableOrdinary
                 AddHandler cnvasShield.MouseEnter, AddressOf SetHonourableOrdinaryHelpText
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Fess", dXLabelLength, 70.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Fess", dLabelTop, 70.0, 40.0))
                 shdTemp.ClearCharges()
 
                 ' Chief
                 shdTemp.AddHonourableOrdinary(Charge.HonourableOrdinaries.Chief, -1)
-                cnvasShield = SmallShield(shdTemp, dXLength, 130)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 130)
                 cnvasShield.Tag = Charge.HonourableOrdinaries.Chief
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf SetHonourableOrdinary
                 AddHandler cnvasShield.MouseEnter, AddressOf SetHonourableOrdinaryHelpText
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Chief", dXLabelLength, 130.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Chief", dLabelTop, 130.0, 40.0))
                 shdTemp.ClearCharges()
 
                 ' Bend
                 shdTemp.AddHonourableOrdinary(Charge.HonourableOrdinaries.Bend, -1)
-                cnvasShield = SmallShield(shdTemp, dXLength, 190)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 190)
                 cnvasShield.Tag = Charge.HonourableOrdinaries.Bend
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf SetHonourableOrdinary
                 AddHandler cnvasShield.MouseEnter, AddressOf SetHonourableOrdinaryHelpText
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Bend", dXLabelLength, 190.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Bend", dLabelTop, 190.0, 40.0))
 
-                ' Four samples fill a column, at 10, 70, 130 and 190. Both coordinates then move
-                ' on by 80 together, so each label keeps its 45 offset from its shield.
-                dXLength += 80
-                dXLabelLength += 80
+                ' Four samples fill a row, at 10, 70, 130 and 190. Both tops then move down by 80
+                ' together, so each label keeps its 45 offset from its shield.
+                dShieldTop += 80
+                dLabelTop += 80
 
                 shdTemp.ClearCharges()
                 ' Bend Sinister
                 shdTemp.AddHonourableOrdinary(Charge.HonourableOrdinaries.BendSinister, -1)
-                cnvasShield = SmallShield(shdTemp, dXLength, 10)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 10)
                 cnvasShield.Tag = Charge.HonourableOrdinaries.BendSinister
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf SetHonourableOrdinary
                 AddHandler cnvasShield.MouseEnter, AddressOf SetHonourableOrdinaryHelpText
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Bend", dXLabelLength, 10.0, 40.0))
-                ' This is the second line of a two-line label, 13 further along the same axis as
-                ' the first line.
-                IconArea.Children.Add(tbCentredText("Sinister", dXLabelLength + 13.0, 10.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Bend", dLabelTop, 10.0, 40.0))
+                ' This is the second line of a two-line label, 13 below the first line.
+                IconArea.Children.Add(tbCentredText("Sinister", dLabelTop + 13.0, 10.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Saltire
                 shdTemp.AddHonourableOrdinary(Charge.HonourableOrdinaries.Saltire, -1)
-                cnvasShield = SmallShield(shdTemp, dXLength, 70)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 70)
                 cnvasShield.Tag = Charge.HonourableOrdinaries.Saltire
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf SetHonourableOrdinary
                 AddHandler cnvasShield.MouseEnter, AddressOf SetHonourableOrdinaryHelpText
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Saltire", dXLabelLength, 70.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Saltire", dLabelTop, 70.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Cheveron
                 shdTemp.AddHonourableOrdinary(Charge.HonourableOrdinaries.Cheveron, -1)
-                cnvasShield = SmallShield(shdTemp, dXLength, 130)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 130)
                 cnvasShield.Tag = Charge.HonourableOrdinaries.Cheveron
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf SetHonourableOrdinary
                 AddHandler cnvasShield.MouseEnter, AddressOf SetHonourableOrdinaryHelpText
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Cheveron", dXLabelLength, 130.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Cheveron", dLabelTop, 130.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Quarter
                 shdTemp.AddHonourableOrdinary(Charge.HonourableOrdinaries.Quarter, -1)
-                cnvasShield = SmallShield(shdTemp, dXLength, 190)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 190)
                 cnvasShield.Tag = Charge.HonourableOrdinaries.Quarter
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf SetHonourableOrdinary
                 AddHandler cnvasShield.MouseEnter, AddressOf SetHonourableOrdinaryHelpText
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Quarter", dXLabelLength, 190.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Quarter", dLabelTop, 190.0, 40.0))
 
-                dXLength += 80
-                dXLabelLength += 80
+                dShieldTop += 80
+                dLabelTop += 80
 
                 shdTemp.ClearCharges()
                 ' Cross
                 shdTemp.AddHonourableOrdinary(Charge.HonourableOrdinaries.Cross, -1)
-                cnvasShield = SmallShield(shdTemp, dXLength, 10)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 10)
                 cnvasShield.Tag = Charge.HonourableOrdinaries.Cross
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf SetHonourableOrdinary
                 AddHandler cnvasShield.MouseEnter, AddressOf SetHonourableOrdinaryHelpText
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Cross", dXLabelLength, 10.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Cross", dLabelTop, 10.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Pile
                 shdTemp.AddHonourableOrdinary(Charge.HonourableOrdinaries.Pile, -1)
-                cnvasShield = SmallShield(shdTemp, dXLength, 70)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 70)
                 cnvasShield.Tag = Charge.HonourableOrdinaries.Pile
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf SetHonourableOrdinary
                 AddHandler cnvasShield.MouseEnter, AddressOf SetHonourableOrdinaryHelpText
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Pile", dXLabelLength, 70.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Pile", dLabelTop, 70.0, 40.0))
 
                 ' The title and details are written after the samples are built, and each page
                 ' sets its own text.
@@ -205,7 +204,7 @@ Partial Public Class Page
                 shdTemp.ClearCharges()
                 ' Greek Cross
                 shdTemp.AddSubOrdinary(Charge.SubOrdinaries.GreekCross, 1, -1, ChargeFill.BaseTinctures.Argent)
-                cnvasShield = SmallShield(shdTemp, dXLength, 10)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 10)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.GreekCross
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
                 ' Sub-ordinary samples carry a SubOrdinaryInfo in Tag, while honourable ordinary
@@ -216,135 +215,135 @@ Partial Public Class Page
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Greek", dXLabelLength, 10.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Greek", dLabelTop, 10.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Latin Cross
                 shdTemp.AddSubOrdinary(Charge.SubOrdinaries.LatinCross, 1, -1, ChargeFill.BaseTinctures.Argent)
-                cnvasShield = SmallShield(shdTemp, dXLength, 70)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 70)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.LatinCross
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Latin", dXLabelLength, 70.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Latin", dLabelTop, 70.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Patriarchal Cross
                 shdTemp.AddSubOrdinary(Charge.SubOrdinaries.PatriarchalCross, 1, -1, ChargeFill.BaseTinctures.Argent)
-                cnvasShield = SmallShield(shdTemp, dXLength, 130)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 130)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.PatriarchalCross
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Patriarcal", dXLabelLength, 130.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Patriarcal", dLabelTop, 130.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Pointed Cross
                 shdTemp.AddSubOrdinary(Charge.SubOrdinaries.PointedCross, 1, -1, ChargeFill.BaseTinctures.Argent)
-                cnvasShield = SmallShield(shdTemp, dXLength, 190)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 190)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.PointedCross
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Pointed", dXLabelLength, 190.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Pointed", dLabelTop, 190.0, 40.0))
 
-                dXLength += 80
-                dXLabelLength += 80
+                dShieldTop += 80
+                dLabelTop += 80
 
                 shdTemp.ClearCharges()
                 ' Maltese Cross
                 shdTemp.AddSubOrdinary(Charge.SubOrdinaries.MalteseCross, 1, -1, ChargeFill.BaseTinctures.Argent)
-                cnvasShield = SmallShield(shdTemp, dXLength, 10)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 10)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.MalteseCross
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Maltese", dXLabelLength, 10.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Maltese", dLabelTop, 10.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Cross Potent
                 shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossPotent, 1, -1, ChargeFill.BaseTinctures.Argent)
-                cnvasShield = SmallShield(shdTemp, dXLength, 70)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 70)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.CrossPotent
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Potent", dXLabelLength, 70.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Potent", dLabelTop, 70.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Cross Formy
                 shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossFormy, 1, -1, ChargeFill.BaseTinctures.Argent)
-                cnvasShield = SmallShield(shdTemp, dXLength, 130)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 130)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.CrossFormy
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Formy", dXLabelLength, 130.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Formy", dLabelTop, 130.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Crosslet
                 shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossCrosslet, 1, -1, ChargeFill.BaseTinctures.Argent)
-                cnvasShield = SmallShield(shdTemp, dXLength, 190)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 190)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.CrossCrosslet
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Crosslet", dXLabelLength, 190.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Crosslet", dLabelTop, 190.0, 40.0))
 
-                dXLength += 80
-                dXLabelLength += 80
+                dShieldTop += 80
+                dLabelTop += 80
                 shdTemp.ClearCharges()
                 ' Crosslet Fitched
                 shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossCrossletFitched, 1, -1, ChargeFill.BaseTinctures.Argent)
-                cnvasShield = SmallShield(shdTemp, dXLength, 10)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 10)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.CrossCrossletFitched
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Crosslet", dXLabelLength, 10.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Crosslet", dLabelTop, 10.0, 40.0))
                 ' This is the second line of "Crosslet Fitched". The step here is 10, not the 13
                 ' used for "Bend Sinister".
-                IconArea.Children.Add(tbCentredText("Fitched", dXLabelLength + 10, 10.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Fitched", dLabelTop + 10, 10.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Pommel
                 shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossPommel, 1, -1, ChargeFill.BaseTinctures.Argent)
-                cnvasShield = SmallShield(shdTemp, dXLength, 70)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 70)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.CrossPommel
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Pommel", dXLabelLength, 70.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Pommel", dLabelTop, 70.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Calvary
                 shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossCalvary, 1, -1, ChargeFill.BaseTinctures.Argent)
-                cnvasShield = SmallShield(shdTemp, dXLength, 130)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 130)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.CrossCalvary
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Calvary", dXLabelLength, 130.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Calvary", dLabelTop, 130.0, 40.0))
 
                 PopupTitle.Text = "Add a Charge / Sub-ordinary / Crosses"
                 PopupItemDetails.Text = "Add a cross shaped sub-ordinary to your shield. Click the shield to add that ordinary to your shield. Some ordinaries can be placed over other sub-ordinaries, but some will replace the sub-ordinary already on the shield."
@@ -360,110 +359,110 @@ Partial Public Class Page
                 ' that colour, so subOrdInfo.tincture below must name the same tincture, or a
                 ' click would add a roundel that differs from the sample shown.
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Gold
-                cnvasShield = SmallShield(shdTemp, dXLength, 10)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 10)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Roundel
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Gold
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Bezant", dXLabelLength, 10.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Bezant", dLabelTop, 10.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Plate
                 iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Argent
-                cnvasShield = SmallShield(shdTemp, dXLength, 70)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 70)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Roundel
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Plate", dXLabelLength, 70.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Plate", dLabelTop, 70.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Torteau
                 iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Gules
-                cnvasShield = SmallShield(shdTemp, dXLength, 130)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 130)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Roundel
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Gules
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Torteau", dXLabelLength, 130.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Torteau", dLabelTop, 130.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Hurt
                 iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Azure
-                cnvasShield = SmallShield(shdTemp, dXLength, 190)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 190)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Roundel
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Azure
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Hurt", dXLabelLength, 190.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Hurt", dLabelTop, 190.0, 40.0))
 
-                dXLength += 80
-                dXLabelLength += 80
+                dShieldTop += 80
+                dLabelTop += 80
 
                 shdTemp.ClearCharges()
                 ' Pomme
                 iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Vert
-                cnvasShield = SmallShield(shdTemp, dXLength, 10)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 10)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Roundel
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Vert
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Pomme", dXLabelLength, 10.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Pomme", dLabelTop, 10.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Pellet
                 shdTemp(1).SetFillType(ChargeFill.FillTypes.Tincture, ChargeFill.BaseTinctures.Gules, ChargeFill.BaseTinctures.Sable)
                 iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Sable
-                cnvasShield = SmallShield(shdTemp, dXLength, 70)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 70)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Roundel
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Sable
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Pellet", dXLabelLength, 70.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Pellet", dLabelTop, 70.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Golpe
                 shdTemp(1).SetFillType(ChargeFill.FillTypes.Tincture, ChargeFill.BaseTinctures.Sable, ChargeFill.BaseTinctures.Sable)
                 iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Purpure
-                cnvasShield = SmallShield(shdTemp, dXLength, 130)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 130)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Roundel
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Purpure
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Golpe", dXLabelLength, 130.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Golpe", dLabelTop, 130.0, 40.0))
 
                 shdTemp.ClearCharges()
                 ' Fountain
                 iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Fountain, 1, -1, ChargeFill.BaseTinctures.Argent)
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Argent
-                cnvasShield = SmallShield(shdTemp, dXLength, 190)
+                cnvasShield = SmallShield(shdTemp, dShieldTop, 190)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Fountain
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
                 cnvasShield.Tag = subOrdInfo
                 cnvasShield.Cursor = Cursors.Hand
                 AddHandler cnvasShield.MouseLeftButtonUp, AddressOf ShowShieldPositions
                 IconArea.Children.Add(cnvasShield)
-                IconArea.Children.Add(tbCentredText("Fountain", dXLabelLength, 190.0, 40.0))
+                IconArea.Children.Add(tbCentredText("Fountain", dLabelTop, 190.0, 40.0))
 
                 PopupTitle.Text = "Add a Charge / Sub-ordinary / Roundels"
                 PopupItemDetails.Text = "Add a disk shaped sub-ordinary to your shield. Click the shield to add that ordinary to your shield. The name of the roundels change depending on the colour chosen."

@@ -233,23 +233,23 @@ Partial Public Class Page
 
     ''' <summary>
     ''' Builds two identical rows of swatches, one for each tincture. For example, tincture 2 has
-    ''' temp = 110, its first row at top 130 and its second at top 160.
+    ''' rowTop = 110, its first row at top 130 and its second at top 160.
     ''' </summary>
     Private Sub DrawTinctureChooserDouble()
 
         Dim theCFill As ChargeFill
         Dim theCanv As Canvas
-        Dim temp, temp2 As Double
+        Dim rowTop, lowerRowTop As Double
         Dim theTB As TextBlock
 
         theCFill = New ChargeFill
 
-        For num2 = 1 To 2
-            temp = 10 + (num2 - 1) * 100
+        For tinctureRow = 1 To 2
+            rowTop = 10 + (tinctureRow - 1) * 100
 
             theTB = New TextBlock
-            theTB.Text = "Tincture " & num2
-            theTB.SetValue(Canvas.TopProperty, temp)
+            theTB.Text = "Tincture " & tinctureRow
+            theTB.SetValue(Canvas.TopProperty, rowTop)
             theTB.SetValue(Canvas.LeftProperty, 10.0)
             TinctureArea2.Children.Add(theTB)
 
@@ -261,12 +261,12 @@ Partial Public Class Page
                 ' must run 0 to 12 in this order.
                 theCFill.TinctureValue1 = num
 
-                theCanv = DrawColourSelector(theCFill, temp + 20.0, (10 + (num * 30)))
+                theCanv = DrawColourSelector(theCFill, rowTop + 20.0, (10 + (num * 30)))
                 ' Tag holds the same number, which the click handler for this tincture row
                 ' receives.
                 theCanv.Tag = num
                 theCanv.Cursor = Cursors.Hand
-                If num2 = 1 Then
+                If tinctureRow = 1 Then
                     AddHandler theCanv.MouseLeftButtonUp, AddressOf SetItemArea1Colour
                 Else
                     AddHandler theCanv.MouseLeftButtonUp, AddressOf SetItemArea2Colour
@@ -274,8 +274,8 @@ Partial Public Class Page
                 TinctureArea2.Children.Add(theCanv)
             Next
 
-            temp2 = temp + 50
-            Dim diff As Double = 10
+            lowerRowTop = rowTop + 50
+            Dim swatchLeft As Double = 10
 
             ' Values 7 to 12 are drawn 40 high on the lower row, at left 10, 40, ... 160.
             For num = 7 To 12
@@ -283,16 +283,16 @@ Partial Public Class Page
                 theCFill.FillType = ChargeFill.FillTypes.Tincture
                 theCFill.TinctureValue1 = num
 
-                theCanv = DrawColourSelector(theCFill, temp2, diff, 40)
+                theCanv = DrawColourSelector(theCFill, lowerRowTop, swatchLeft, 40)
                 theCanv.Tag = num
                 theCanv.Cursor = Cursors.Hand
-                If num2 = 1 Then
+                If tinctureRow = 1 Then
                     AddHandler theCanv.MouseLeftButtonUp, AddressOf SetItemArea1Colour
                 Else
                     AddHandler theCanv.MouseLeftButtonUp, AddressOf SetItemArea2Colour
                 End If
                 TinctureArea2.Children.Add(theCanv)
-                diff += 30
+                swatchLeft += 30
             Next
 
         Next
@@ -396,9 +396,9 @@ finish:
         Popup2ItemDetails.Text = "Please now select the number and position on the shield for your selected charge."
 
         theShield = New Shield
-        Dim ts2 As Double = 0
-        Dim ts1 As Double = 10
-        Dim dHeight As Double = 40.0
+        Dim thumbTop As Double = 0
+        Dim thumbLeft As Double = 10
+        Dim thumbWidth As Double = 40.0
 
         ' Field 1 is Sable and field 2 is Gules so that divided fields show both parts. The dots
         ' are added in Argent so they stand out on either.
@@ -448,13 +448,13 @@ finish:
                 If m_oaChargePosGroups(num).OnHonourableOrd <> Charge.HonourableOrdinaries.None Then
 
                     ' A new honourable ordinary starts a fresh row unless the current row is still
-                    ' empty (ts1 = 10). This keeps each ordinary's positions together only if
+                    ' empty (thumbLeft = 10). This keeps each ordinary's positions together only if
                     ' groups of the same ordinary are adjacent in the array.
                     If Not m_oaChargePosGroups(num).OnHonourableOrd = lastHonOrd Then
                         lastHonOrd = m_oaChargePosGroups(num).OnHonourableOrd
-                        If ts1 > 10 Then
-                            ts1 = 10
-                            ts2 = ts2 + spaceBetweenShields
+                        If thumbLeft > 10 Then
+                            thumbLeft = 10
+                            thumbTop = thumbTop + spaceBetweenShields
                         End If
                     End If
                     theShield.AddHonourableOrdinary(m_oaChargePosGroups(num).OnHonourableOrd, -1)
@@ -471,9 +471,9 @@ finish:
                         theShield.AddSubOrdinary(Charge.SubOrdinaries.LargeDot, m_oaChargePosGroups(num).Key, -1, ChargeFill.BaseTinctures.Argent)
                 End Select
 
-                ' ts2 is passed as the top and ts1 as the left. ts1 therefore moves across by
-                ' dHeight and ts2 moves down by spaceBetweenShields.
-                theCanv2 = SmallShield(theShield, ts2, ts1)
+                ' thumbLeft moves across by thumbWidth and thumbTop moves down by
+                ' spaceBetweenShields.
+                theCanv2 = SmallShield(theShield, thumbTop, thumbLeft)
 
                 ' Each thumbnail's Tag carries the sender's SubOrdinaryInfo with shieldPos set to
                 ' this group's key, ready for SetSubOrdinary.
@@ -482,13 +482,13 @@ finish:
                 theCanv2.Cursor = Cursors.Hand
                 AddHandler theCanv2.MouseLeftButtonUp, AddressOf SetSubOrdinary
                 Icon2Area.Children.Add(theCanv2)
-                ts1 = ts1 + dHeight
+                thumbLeft = thumbLeft + thumbWidth
 
                 ' Wrapping at 320 gives eight thumbnails per row, at left 10, 50, ... 290. After
-                ' the one at 290, ts1 becomes 330 and the next goes to left 10, 50 lower.
-                If ts1 > 320 Then
-                    ts1 = 10
-                    ts2 = ts2 + spaceBetweenShields
+                ' the one at 290, thumbLeft becomes 330 and the next goes to left 10, 50 lower.
+                If thumbLeft > 320 Then
+                    thumbLeft = 10
+                    thumbTop = thumbTop + spaceBetweenShields
                 End If
 
             End If
