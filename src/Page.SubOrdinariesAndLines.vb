@@ -11,14 +11,14 @@ Partial Public Class Page
     Private Function CopyPath(ByVal p As PathGeometry, ByVal v_rectType As RectTypes, _
         ByVal v_ScaleX As Double, ByVal v_ScaleY As Double, Optional ByVal v_figIndex As Integer = 0, _
         Optional ByVal v_bIsClosed As Boolean = True, Optional ByVal AddOffset As Boolean = False) As clipPath
-        Dim b As Double
-        Dim d As Double
+        Dim scaleX As Double
+        Dim scaleY As Double
         Dim outPath As New clipPath()
         Dim r As myRect = GetRect(v_rectType)
         Dim offsetX As Double = 0
         Dim offsetY As Double = 0
-        b = v_ScaleX
-        d = v_ScaleY
+        scaleX = v_ScaleX
+        scaleY = v_ScaleY
         ' Without AddOffset the result stays in shape coordinates and the caller positions it with
         ' a transform.
         If AddOffset = True Then
@@ -27,24 +27,24 @@ Partial Public Class Page
         End If
         'If the figure is one of the 'thumb' figures, the scale is 1/10
         If v_rectType = RectTypes.Thumbs Then
-            b = 0.1
-            d = 0.1
+            scaleX = 0.1
+            scaleY = 0.1
         End If
-        outPath.StartPoint(offsetX + p.Figures(v_figIndex).StartPoint.X * b, offsetY + p.Figures(v_figIndex).StartPoint.Y * d, _
+        outPath.StartPoint(offsetX + p.Figures(v_figIndex).StartPoint.X * scaleX, offsetY + p.Figures(v_figIndex).StartPoint.Y * scaleY, _
             v_bIsClosed)
         ' Only line and arc segments are reproduced, so the resource figures need to use just
         ' these two kinds.
         For i As Integer = 0 To p.Figures(v_figIndex).Segments.Count - 1
             If TypeOf p.Figures(v_figIndex).Segments(i) Is LineSegment Then
                 Dim seg As LineSegment = CType(p.Figures(v_figIndex).Segments(i), LineSegment)
-                outPath.addLineTo(offsetX + seg.Point.X * b, offsetY + seg.Point.Y * d)
+                outPath.addLineTo(offsetX + seg.Point.X * scaleX, offsetY + seg.Point.Y * scaleY)
             ElseIf TypeOf p.Figures(v_figIndex).Segments(i) Is ArcSegment Then
                 Dim seg As ArcSegment = CType(p.Figures(v_figIndex).Segments(i), ArcSegment)
                 ' The arc radius is scaled by the X factor only, taken from Size.Width, so arcs
                 ' stay circular under a non-uniform scale. For example, width 10 at ScaleX 2 and
                 ' ScaleY 0.5 gives radius 20.
-                outPath.addArcTo(New Point(offsetX + seg.Point.X * b, offsetY + seg.Point.Y * d), _
-                    seg.SweepDirection, seg.Size.Width * b, seg.IsLargeArc)
+                outPath.addArcTo(New Point(offsetX + seg.Point.X * scaleX, offsetY + seg.Point.Y * scaleY), _
+                    seg.SweepDirection, seg.Size.Width * scaleX, seg.IsLargeArc)
             End If
         Next
         CopyPath = outPath
@@ -267,19 +267,17 @@ Partial Public Class Page
         ByVal v_bReverse As Boolean)
         Dim dAngledHalfWidth As Double
         Dim dBevilledHalfWidth As Double
-        Dim lobeWidth As Double
+        Dim dLobeLineWidth As Double
         Dim numberOfLobes As Integer
-        Dim dEmbatLWidth As Double
-        Dim embatLWidth As Double
-        Dim i5 As Integer
-        Dim createdEMB7 As Double
-        Dim i_createdEMB As Integer
-        Dim angleBulgeWidth As Double
+        Dim dLobeWidth As Double
+        Dim lastLobeX As Double
+        Dim iLobe As Integer
+        Dim dBulgeLineWidth As Double
         Dim numberOfBulges As Integer
         Dim dBulgeWidth As Double
         Dim sw As System.Windows.Media.SweepDirection
-        Dim l As Double
-        Dim i As Integer
+        Dim lastBulgeX As Double
+        Dim iBulge As Integer
         Dim dToothDepth As Double
         Dim dToothLineWidth As Double
         Dim numberOfTeeth As Integer
@@ -292,10 +290,9 @@ Partial Public Class Page
         Dim lastIX As Double
         Dim iIndent As Integer
         Dim dBattleLineWidth As Double
-        Dim numberofEMBArcs As Integer
+        Dim numberOfBattlements As Integer
         Dim dBattleWidth As Double
-        Dim lastIX1 As Double
-        Dim lastIX2 As Double
+        Dim lastBattleX As Double
         Dim iBattle As Integer
 
         Select Case v_linetype
@@ -334,57 +331,57 @@ Partial Public Class Page
                     r_clipPath.addLineTo(v_endpoint)
                 End If
             Case Shield.LineTypes.Dovetailed
-                lobeWidth = CDbl((v_endpoint.X - v_startpoint.X))
+                dLobeLineWidth = CDbl((v_endpoint.X - v_startpoint.X))
                 ' Repeat count is the length in whole indents, rounded down to an even number. For
                 ' example, a length of 110 with an indent of 15 gives 7, then 6 widths of 18.33
                 ' each, drawn as 3 lobes of two widths. Below two indents the count is 0 and the
                 ' loop adds nothing.
-                numberOfLobes = Math.Floor(lobeWidth / m_dblEmbattledIndent)
+                numberOfLobes = Math.Floor(dLobeLineWidth / m_dblEmbattledIndent)
                 If numberOfLobes Mod 2 = 1 Then
                     numberOfLobes = numberOfLobes - 1
                 End If
-                dEmbatLWidth = CDbl(lobeWidth / numberOfLobes)
+                dLobeWidth = CDbl(dLobeLineWidth / numberOfLobes)
                 If v_bReverse = True Then
                     'Draw an embattled line right to left starting at the 
                     'end point, and ending at the starting point.
-                    embatLWidth = v_endpoint.X
-                    For i5 = 1 To CInt(numberOfLobes / 2) Step 1
-                        If i5 > 1 Then
-                            r_clipPath.addLineTo(embatLWidth + dEmbatLWidth / 4, v_startpoint.Y)
+                    lastLobeX = v_endpoint.X
+                    For iLobe = 1 To CInt(numberOfLobes / 2) Step 1
+                        If iLobe > 1 Then
+                            r_clipPath.addLineTo(lastLobeX + dLobeWidth / 4, v_startpoint.Y)
                         End If
-                        r_clipPath.addLineTo(embatLWidth - dEmbatLWidth - dEmbatLWidth / 4, v_startpoint.Y)
-                        r_clipPath.addLineTo(embatLWidth - dEmbatLWidth + dEmbatLWidth / 4, v_startpoint.Y - m_dblEmbattledIndent)
-                        r_clipPath.addLineTo(embatLWidth - dEmbatLWidth * 2 - dEmbatLWidth / 4, v_startpoint.Y - m_dblEmbattledIndent)
-                        embatLWidth = embatLWidth - (dEmbatLWidth * 2)
+                        r_clipPath.addLineTo(lastLobeX - dLobeWidth - dLobeWidth / 4, v_startpoint.Y)
+                        r_clipPath.addLineTo(lastLobeX - dLobeWidth + dLobeWidth / 4, v_startpoint.Y - m_dblEmbattledIndent)
+                        r_clipPath.addLineTo(lastLobeX - dLobeWidth * 2 - dLobeWidth / 4, v_startpoint.Y - m_dblEmbattledIndent)
+                        lastLobeX = lastLobeX - (dLobeWidth * 2)
                     Next
                 Else
                     'Draw an embattled line from the starting point using the 
                     'overHang style
-                    createdEMB7 = v_startpoint.X
-                    For i_createdEMB = 1 To CInt(numberOfLobes / 2) Step 1
+                    lastLobeX = v_startpoint.X
+                    For iLobe = 1 To CInt(numberOfLobes / 2) Step 1
                         ' The first lobe skips the return to the base line, because the path
                         ' already starts on it.
-                        If i_createdEMB > 1 Then
-                            r_clipPath.addLineTo(createdEMB7 - dEmbatLWidth / 4, v_startpoint.Y)
+                        If iLobe > 1 Then
+                            r_clipPath.addLineTo(lastLobeX - dLobeWidth / 4, v_startpoint.Y)
                         End If
                         ' The base runs a quarter width past the lobe and the top starts a quarter
                         ' width before it, so each lobe widens outward into the dovetail shape.
-                        r_clipPath.addLineTo(createdEMB7 + dEmbatLWidth + dEmbatLWidth / 4, v_startpoint.Y)
-                        r_clipPath.addLineTo(createdEMB7 + dEmbatLWidth - dEmbatLWidth / 4, v_startpoint.Y - m_dblEmbattledIndent)
-                        r_clipPath.addLineTo(createdEMB7 + dEmbatLWidth * 2 + dEmbatLWidth / 4, v_startpoint.Y - m_dblEmbattledIndent)
-                        createdEMB7 = createdEMB7 + (dEmbatLWidth * 2)
+                        r_clipPath.addLineTo(lastLobeX + dLobeWidth + dLobeWidth / 4, v_startpoint.Y)
+                        r_clipPath.addLineTo(lastLobeX + dLobeWidth - dLobeWidth / 4, v_startpoint.Y - m_dblEmbattledIndent)
+                        r_clipPath.addLineTo(lastLobeX + dLobeWidth * 2 + dLobeWidth / 4, v_startpoint.Y - m_dblEmbattledIndent)
+                        lastLobeX = lastLobeX + (dLobeWidth * 2)
                     Next
                 End If
             Case Shield.LineTypes.Engrailed, _
                     Shield.LineTypes.Invected
-                angleBulgeWidth = (v_endpoint.X - v_startpoint.X)
-                numberOfBulges = Math.Floor(CDbl(angleBulgeWidth / m_dblEmbattledIndent))
+                dBulgeLineWidth = (v_endpoint.X - v_startpoint.X)
+                numberOfBulges = Math.Floor(CDbl(dBulgeLineWidth / m_dblEmbattledIndent))
                 If numberOfBulges Mod 2 = 1 Then
                     numberOfBulges = numberOfBulges - 1
                 End If
                 ' The count is even, as for the dovetail. Each arc has radius dBulgeWidth and ends
                 ' 2 × dBulgeWidth away, so every arc is a half circle.
-                dBulgeWidth = CDbl(angleBulgeWidth / numberOfBulges)
+                dBulgeWidth = CDbl(dBulgeLineWidth / numberOfBulges)
 
                 If v_bReverse = True Then
                     ' produce a line which goes in the opposite direction to default
@@ -396,11 +393,11 @@ Partial Public Class Page
                         sw = SweepDirection.Counterclockwise
                     End If
 
-                    l = v_endpoint.X
-                    For i = 1 To CInt(numberOfBulges / 2)
-                        r_clipPath.addArcTo(New Point(l - dBulgeWidth * 2, v_startpoint.Y), _
+                    lastBulgeX = v_endpoint.X
+                    For iBulge = 1 To CInt(numberOfBulges / 2)
+                        r_clipPath.addArcTo(New Point(lastBulgeX - dBulgeWidth * 2, v_startpoint.Y), _
                                 sw, dBulgeWidth)
-                        l -= dBulgeWidth * 2
+                        lastBulgeX -= dBulgeWidth * 2
                     Next
                 Else
                 End If
@@ -450,37 +447,37 @@ Partial Public Class Page
                 End If
             Case Shield.LineTypes.Embattled
                 dBattleLineWidth = v_endpoint.X - v_startpoint.X
-                numberofEMBArcs = Math.Floor(dBattleLineWidth / m_dblEmbattledIndent)
-                If numberofEMBArcs Mod 2 = 1 Then
-                    numberofEMBArcs = numberofEMBArcs - 1
+                numberOfBattlements = Math.Floor(dBattleLineWidth / m_dblEmbattledIndent)
+                If numberOfBattlements Mod 2 = 1 Then
+                    numberOfBattlements = numberOfBattlements - 1
                 End If
-                dBattleWidth = dBattleLineWidth / numberofEMBArcs
+                dBattleWidth = dBattleLineWidth / numberOfBattlements
                 If v_bReverse = True Then
                     'Draw an embattled line right to left starting at the end point
-                    lastIX1 = v_endpoint.X
-                    For iBattle = 1 To CInt(numberofEMBArcs / 2) Step 1
+                    lastBattleX = v_endpoint.X
+                    For iBattle = 1 To CInt(numberOfBattlements / 2) Step 1
                         ' The first merlon skips the return to the base line, because the path
                         ' already starts on it.
                         If iBattle > 1 Then
-                            r_clipPath.addLineTo(lastIX1, v_startpoint.Y)
+                            r_clipPath.addLineTo(lastBattleX, v_startpoint.Y)
                         End If
-                        r_clipPath.addLineTo(lastIX1 - dBattleWidth, v_startpoint.Y)
-                        r_clipPath.addLineTo(lastIX1 - dBattleWidth, v_startpoint.Y - m_dblEmbattledIndent)
-                        r_clipPath.addLineTo(lastIX1 - dBattleWidth * 2, v_startpoint.Y - m_dblEmbattledIndent)
-                        lastIX1 -= dBattleWidth * 2
+                        r_clipPath.addLineTo(lastBattleX - dBattleWidth, v_startpoint.Y)
+                        r_clipPath.addLineTo(lastBattleX - dBattleWidth, v_startpoint.Y - m_dblEmbattledIndent)
+                        r_clipPath.addLineTo(lastBattleX - dBattleWidth * 2, v_startpoint.Y - m_dblEmbattledIndent)
+                        lastBattleX -= dBattleWidth * 2
                     Next
                 Else
                     'Draw an embattled line from the starting point using the 
                     'normal style
-                    lastIX2 = v_startpoint.X
-                    For iBattle = 1 To CInt(numberofEMBArcs / 2) Step 1
+                    lastBattleX = v_startpoint.X
+                    For iBattle = 1 To CInt(numberOfBattlements / 2) Step 1
                         If iBattle > 1 Then
-                            r_clipPath.addLineTo(lastIX2, v_startpoint.Y)
+                            r_clipPath.addLineTo(lastBattleX, v_startpoint.Y)
                         End If
-                        r_clipPath.addLineTo(lastIX2 + dBattleWidth, v_startpoint.Y)
-                        r_clipPath.addLineTo(lastIX2 + dBattleWidth, v_startpoint.Y - m_dblEmbattledIndent)
-                        r_clipPath.addLineTo(lastIX2 + dBattleWidth * 2, v_startpoint.Y - m_dblEmbattledIndent)
-                        lastIX2 += dBattleWidth * 2
+                        r_clipPath.addLineTo(lastBattleX + dBattleWidth, v_startpoint.Y)
+                        r_clipPath.addLineTo(lastBattleX + dBattleWidth, v_startpoint.Y - m_dblEmbattledIndent)
+                        r_clipPath.addLineTo(lastBattleX + dBattleWidth * 2, v_startpoint.Y - m_dblEmbattledIndent)
+                        lastBattleX += dBattleWidth * 2
                     Next
                 End If
         End Select
@@ -506,34 +503,34 @@ Partial Public Class Page
         ByVal v_bReverse As Boolean)
         Dim dAngledHalfHeight As Double
         Dim dBevilledHalfHeight As Double
-        Dim indentLHeight As Double
+        Dim dIndentLineHeight As Double
         Dim numberOfIndents As Integer
         Dim dIndentHeight As Double
         Dim lastIY As Double
         Dim iIndent As Integer
-        Dim dovetailLHeight As Double
+        Dim dDovetailLineHeight As Double
         Dim numberOfDovetails As Integer
         Dim dDovetailHeight As Double
-        Dim createdEMB3 As Double
+        Dim lastDovetailY As Double
         Dim dOverhang As Double
-        Dim i_createdEMB As Integer
-        Dim embatLWidth As Double
-        Dim numberofEMBArcs As Integer
-        Dim dEmbatLWidth As Double
-        Dim createdEMB4 As Double
-        Dim i2 As Integer
-        Dim dragonTeethLWidth As Double
+        Dim iDovetail As Integer
+        Dim dBattleLineHeight As Double
+        Dim numberOfBattlements As Integer
+        Dim dBattleHeight As Double
+        Dim lastBattleY As Double
+        Dim iBattle As Integer
+        Dim dToothLineHeight As Double
         Dim dToothDepth As Double
-        Dim evenRightLineParts2 As Integer
-        Dim dLWidth As Double
-        Dim lastIY2 As Double
-        Dim i_createdEMB2 As Integer
-        Dim rwlArcWidth As Double
-        Dim iInvectedLineArcs As Integer
-        Dim dPcsHt As Double
-        Dim rglyRightLineSweep As System.Windows.Media.SweepDirection
-        Dim rglyRightLineCurveHeight As Double
-        Dim i As Integer
+        Dim numberOfTeeth As Integer
+        Dim dToothHeight As Double
+        Dim lastToothY As Double
+        Dim iTooth As Integer
+        Dim dBulgeLineHeight As Double
+        Dim numberOfBulges As Integer
+        Dim dBulgeHeight As Double
+        Dim sweep As System.Windows.Media.SweepDirection
+        Dim lastBulgeY As Double
+        Dim iBulge As Integer
         Dim dIndent As Double = m_dblEmbattledIndent
 
         ' A reversed indented, dovetailed, embattled or raguly side runs from v_endpoint back up to
@@ -579,12 +576,12 @@ Partial Public Class Page
                     r_clipPath.addLineTo(v_endpoint)
                 End If
             Case Shield.LineTypes.Indented
-                indentLHeight = v_endpoint.Y - v_startpoint.Y
-                numberOfIndents = Math.Floor(CDbl(indentLHeight / dIndent))
+                dIndentLineHeight = v_endpoint.Y - v_startpoint.Y
+                numberOfIndents = Math.Floor(CDbl(dIndentLineHeight / dIndent))
                 If numberOfIndents Mod 2 = 1 Then
                     numberOfIndents = numberOfIndents - 1
                 End If
-                dIndentHeight = indentLHeight / numberOfIndents
+                dIndentHeight = dIndentLineHeight / numberOfIndents
                 lastIY = v_startpoint.Y
                 For iIndent = 1 To CInt(numberOfIndents / 2) Step 1
                     ' Points go right (+X) by 2 × m_dblEmbattledIndent, left on a reversed side. The
@@ -594,90 +591,90 @@ Partial Public Class Page
                     lastIY = lastIY + (dIndentHeight * 2)
                 Next
             Case Shield.LineTypes.Dovetailed
-                dovetailLHeight = v_endpoint.Y - v_startpoint.Y
-                numberOfDovetails = Math.Floor(CDbl(dovetailLHeight / dIndent))
+                dDovetailLineHeight = v_endpoint.Y - v_startpoint.Y
+                numberOfDovetails = Math.Floor(CDbl(dDovetailLineHeight / dIndent))
                 If numberOfDovetails Mod 2 = 1 Then
                     numberOfDovetails = numberOfDovetails - 1
                 End If
-                dDovetailHeight = dovetailLHeight / numberOfDovetails
+                dDovetailHeight = dDovetailLineHeight / numberOfDovetails
                 'Draw an embattled line moving down using the overHang style
-                createdEMB3 = v_startpoint.Y
+                lastDovetailY = v_startpoint.Y
                 dOverhang = dDovetailHeight / 4
-                For i_createdEMB = 1 To CInt(numberOfDovetails / 2) Step 1
-                    If i_createdEMB > 1 Then
-                        r_clipPath.addLineTo(v_startpoint.X, createdEMB3 - dOverhang)
+                For iDovetail = 1 To CInt(numberOfDovetails / 2) Step 1
+                    If iDovetail > 1 Then
+                        r_clipPath.addLineTo(v_startpoint.X, lastDovetailY - dOverhang)
                     End If
-                    r_clipPath.addLineTo(v_startpoint.X, createdEMB3 + dDovetailHeight + dOverhang)
-                    r_clipPath.addLineTo(v_startpoint.X - dIndent, createdEMB3 + dDovetailHeight - dOverhang)
-                    r_clipPath.addLineTo(v_startpoint.X - dIndent, createdEMB3 + dDovetailHeight * 2 + dOverhang)
-                    createdEMB3 = createdEMB3 + (dDovetailHeight * 2)
+                    r_clipPath.addLineTo(v_startpoint.X, lastDovetailY + dDovetailHeight + dOverhang)
+                    r_clipPath.addLineTo(v_startpoint.X - dIndent, lastDovetailY + dDovetailHeight - dOverhang)
+                    r_clipPath.addLineTo(v_startpoint.X - dIndent, lastDovetailY + dDovetailHeight * 2 + dOverhang)
+                    lastDovetailY = lastDovetailY + (dDovetailHeight * 2)
                 Next
             Case Shield.LineTypes.Embattled
-                embatLWidth = v_endpoint.Y - v_startpoint.Y
-                numberofEMBArcs = Math.Floor(CDbl(embatLWidth / dIndent))
-                If numberofEMBArcs Mod 2 = 1 Then
-                    numberofEMBArcs = numberofEMBArcs - 1
+                dBattleLineHeight = v_endpoint.Y - v_startpoint.Y
+                numberOfBattlements = Math.Floor(CDbl(dBattleLineHeight / dIndent))
+                If numberOfBattlements Mod 2 = 1 Then
+                    numberOfBattlements = numberOfBattlements - 1
                 End If
-                dEmbatLWidth = CDbl(embatLWidth / numberofEMBArcs)
+                dBattleHeight = CDbl(dBattleLineHeight / numberOfBattlements)
                 'Draw an embattled line from the starting point using the 
                 'normal style
-                createdEMB4 = v_startpoint.Y
-                For i2 = 1 To CInt(numberofEMBArcs / 2) Step 1
-                    If i2 > 1 Then
-                        r_clipPath.addLineTo(v_startpoint.X, createdEMB4)
+                lastBattleY = v_startpoint.Y
+                For iBattle = 1 To CInt(numberOfBattlements / 2) Step 1
+                    If iBattle > 1 Then
+                        r_clipPath.addLineTo(v_startpoint.X, lastBattleY)
                     End If
-                    r_clipPath.addLineTo(v_startpoint.X, createdEMB4 + dEmbatLWidth)
-                    r_clipPath.addLineTo(v_startpoint.X - dIndent, createdEMB4 + dEmbatLWidth)
-                    r_clipPath.addLineTo(v_startpoint.X - dIndent, createdEMB4 + dEmbatLWidth * 2)
-                    createdEMB4 = createdEMB4 + (dEmbatLWidth * 2)
-                Next i2
+                    r_clipPath.addLineTo(v_startpoint.X, lastBattleY + dBattleHeight)
+                    r_clipPath.addLineTo(v_startpoint.X - dIndent, lastBattleY + dBattleHeight)
+                    r_clipPath.addLineTo(v_startpoint.X - dIndent, lastBattleY + dBattleHeight * 2)
+                    lastBattleY = lastBattleY + (dBattleHeight * 2)
+                Next iBattle
             Case Shield.LineTypes.Ragully
-                dragonTeethLWidth = v_endpoint.Y - v_startpoint.Y
+                dToothLineHeight = v_endpoint.Y - v_startpoint.Y
                 dToothDepth = 20 * Math.Sign(dIndent)
-                evenRightLineParts2 = Math.Floor(CDbl(dragonTeethLWidth / dToothDepth))
-                If evenRightLineParts2 Mod 2 = 1 Then
-                    evenRightLineParts2 = evenRightLineParts2 - 1
+                numberOfTeeth = Math.Floor(CDbl(dToothLineHeight / dToothDepth))
+                If numberOfTeeth Mod 2 = 1 Then
+                    numberOfTeeth = numberOfTeeth - 1
                 End If
-                dLWidth = CDbl(dragonTeethLWidth / evenRightLineParts2)
+                dToothHeight = CDbl(dToothLineHeight / numberOfTeeth)
                 'draw the pts from the top down, or from the bottom up when reversed
-                lastIY2 = v_startpoint.Y
+                lastToothY = v_startpoint.Y
                 ' The count is even, so halving is exact. Each pass covers two steps, so the teeth
                 ' span the full height before the final line to v_endpoint.
-                For i_createdEMB2 = 1 To CInt(evenRightLineParts2 / 2) Step 1
-                    If i_createdEMB2 > 1 Then
-                        r_clipPath.addLineTo(v_startpoint.X, lastIY2)
+                For iTooth = 1 To CInt(numberOfTeeth / 2) Step 1
+                    If iTooth > 1 Then
+                        r_clipPath.addLineTo(v_startpoint.X, lastToothY)
                     End If
                     ' Raguly teeth stand 20 units to the right, to the left on a reversed side.
-                    r_clipPath.addLineTo(v_startpoint.X + dToothDepth, lastIY2 + dLWidth)
-                    r_clipPath.addLineTo(v_startpoint.X + dToothDepth, lastIY2 + dLWidth * 2)
-                    r_clipPath.addLineTo(v_startpoint.X, lastIY2 + dLWidth)
-                    lastIY2 = lastIY2 + (dLWidth * 2)
+                    r_clipPath.addLineTo(v_startpoint.X + dToothDepth, lastToothY + dToothHeight)
+                    r_clipPath.addLineTo(v_startpoint.X + dToothDepth, lastToothY + dToothHeight * 2)
+                    r_clipPath.addLineTo(v_startpoint.X, lastToothY + dToothHeight)
+                    lastToothY = lastToothY + (dToothHeight * 2)
                 Next
                 r_clipPath.addLineTo(v_endpoint.X, v_endpoint.Y)
             Case Shield.LineTypes.Engrailed, _
                     Shield.LineTypes.Invected
-                rwlArcWidth = v_endpoint.Y - v_startpoint.Y
-                iInvectedLineArcs = Math.Floor(CDbl(rwlArcWidth / m_dblEmbattledIndent))
-                If iInvectedLineArcs Mod 2 = 1 Then
-                    iInvectedLineArcs = iInvectedLineArcs - 1
+                dBulgeLineHeight = v_endpoint.Y - v_startpoint.Y
+                numberOfBulges = Math.Floor(CDbl(dBulgeLineHeight / m_dblEmbattledIndent))
+                If numberOfBulges Mod 2 = 1 Then
+                    numberOfBulges = numberOfBulges - 1
                 End If
-                dPcsHt = rwlArcWidth / iInvectedLineArcs
+                dBulgeHeight = dBulgeLineHeight / numberOfBulges
 
                 If v_bReverse = True Then
                 Else
                     If v_linetype = Shield.LineTypes.Invected Then
-                        rglyRightLineSweep = SweepDirection.Clockwise
+                        sweep = SweepDirection.Clockwise
                     Else
-                        rglyRightLineSweep = SweepDirection.Counterclockwise
+                        sweep = SweepDirection.Counterclockwise
                     End If
 
-                    rglyRightLineCurveHeight = v_startpoint.Y
-                    For i = 1 To CInt(iInvectedLineArcs / 2) Step 1
-                        ' The radius equals dPcsHt and each endpoint is 2 × dPcsHt lower, so every
-                        ' arc is a half circle.
-                        r_clipPath.addArcTo(New Point(v_startpoint.X, rglyRightLineCurveHeight + dPcsHt * 2), _
-                                rglyRightLineSweep, dPcsHt)
-                        rglyRightLineCurveHeight = rglyRightLineCurveHeight + (dPcsHt * 2)
+                    lastBulgeY = v_startpoint.Y
+                    For iBulge = 1 To CInt(numberOfBulges / 2) Step 1
+                        ' The radius equals dBulgeHeight and each endpoint is 2 × dBulgeHeight
+                        ' lower, so every arc is a half circle.
+                        r_clipPath.addArcTo(New Point(v_startpoint.X, lastBulgeY + dBulgeHeight * 2), _
+                                sweep, dBulgeHeight)
+                        lastBulgeY = lastBulgeY + (dBulgeHeight * 2)
                     Next
                 End If
         End Select
