@@ -338,11 +338,11 @@ Public Class Charge
                     Case HonourableOrdinaries.BendSinister
                         GetChargeName = "a bend sinister"
                     Case HonourableOrdinaries.Cross
-                        ' Diminutive changes the wording only for the cross. 1 gives the quarterly
-                        ' pierced form; any other value, including the default 0, gives the plain
-                        ' cross.
+                        ' Diminutive changes the wording only for the cross. Pierced gives the
+                        ' quarterly pierced form; any other value, including the default 0, gives
+                        ' the plain cross.
                         Select Case _diminutive
-                            Case 1 : GetChargeName = "a cross quarterly pierced"
+                            Case utils.DiminuitiveOfCross.Pierced : GetChargeName = "a cross quarterly pierced"
                             Case Else : GetChargeName = "a cross"
                         End Select
                     Case HonourableOrdinaries.Saltire

@@ -223,7 +223,7 @@ Partial Public Class Page
 
             ' Charges are blazoned only when the shield mode is above 3 and at least one charge
             ' exists.
-            If m_iShieldMode > 3 And m_theShield.ChargeCount > 0 Then
+            If m_iShieldMode > utils.ShieldDesignMode.Party And m_theShield.ChargeCount > 0 Then
                 ' The charges are blazoned in four passes, and the pass order fixes the word
                 ' order: semy charges first, then honourable ordinaries other than a chief, then
                 ' charges placed around the ordinary, then charges placed on it. Every pass skips

@@ -476,7 +476,7 @@ Partial Public Class Page
                         ' v_shieldItem.
                         v_divisiontype = CType(v_xdoc.Element("SHIELD").Element("division").Attribute("type"), Integer)
                         ' In mode 2, division codes above 8 are replaced by 0.
-                        If m_iShieldMode = 2 And v_divisiontype > 8 Then
+                        If m_iShieldMode = utils.ShieldDesignMode.DivOfField And v_divisiontype > 8 Then
                             ' code for version 1.2 - if the division is a post 1.1 one then just use no division
                             v_divisiontype = 0
                         End If

@@ -137,7 +137,7 @@ Partial Public Class Page
 
         ' The third row (Barry, Gyronny, Paly, Bendy) appears only when m_iShieldMode is above
         ' 2. Lower modes get eight options.
-        If m_iShieldMode > 2 Then
+        If m_iShieldMode > utils.ShieldDesignMode.DivOfField Then
             SmallShieldTop += 90
             TextTop += 90
 
@@ -387,7 +387,7 @@ Partial Public Class Page
         ' The same sample shield is reused, so it is cleared to show only this group's charge.
         LHshield.ClearCharges()
 
-        LHshield.AddSubOrdinary(Charge.SubOrdinaries.GreekCross, 1, -1, ChargeFill.BaseTinctures.Argent)
+        LHshield.AddSubOrdinary(Charge.SubOrdinaries.GreekCross, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
         cnvSmallShield = SmallShield(LHshield, SmallShieldTop, SmallShieldLeft)
         cnvSmallShield.Tag = "1"
         cnvSmallShield.Cursor = Cursors.Hand
@@ -402,7 +402,7 @@ Partial Public Class Page
 
         ' AddSubOrdinary returns the new charge's number, which GetCharge uses to restyle the
         ' roundel after it has been added.
-        Dim iCharge As Integer = LHshield.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
+        Dim iCharge As Integer = LHshield.AddSubOrdinary(Charge.SubOrdinaries.Roundel, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
         ' Argent is replaced with Gold after the roundel is created.
         LHshield.GetCharge(iCharge).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Gold
         cnvSmallShield = SmallShield(LHshield, SmallShieldTop, SmallShieldLeft)

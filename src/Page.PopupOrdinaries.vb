@@ -203,7 +203,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Greek Cross
-                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.GreekCross, 1, -1, ChargeFill.BaseTinctures.Argent)
+                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.GreekCross, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 10)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.GreekCross
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
@@ -219,7 +219,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Latin Cross
-                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.LatinCross, 1, -1, ChargeFill.BaseTinctures.Argent)
+                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.LatinCross, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 70)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.LatinCross
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
@@ -231,7 +231,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Patriarchal Cross
-                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.PatriarchalCross, 1, -1, ChargeFill.BaseTinctures.Argent)
+                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.PatriarchalCross, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 130)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.PatriarchalCross
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
@@ -243,7 +243,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Pointed Cross
-                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.PointedCross, 1, -1, ChargeFill.BaseTinctures.Argent)
+                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.PointedCross, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 190)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.PointedCross
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
@@ -258,7 +258,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Maltese Cross
-                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.MalteseCross, 1, -1, ChargeFill.BaseTinctures.Argent)
+                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.MalteseCross, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 10)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.MalteseCross
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
@@ -270,7 +270,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Cross Potent
-                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossPotent, 1, -1, ChargeFill.BaseTinctures.Argent)
+                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossPotent, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 70)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.CrossPotent
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
@@ -282,7 +282,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Cross Formy
-                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossFormy, 1, -1, ChargeFill.BaseTinctures.Argent)
+                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossFormy, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 130)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.CrossFormy
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
@@ -294,7 +294,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Crosslet
-                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossCrosslet, 1, -1, ChargeFill.BaseTinctures.Argent)
+                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossCrosslet, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 190)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.CrossCrosslet
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
@@ -308,7 +308,7 @@ Partial Public Class Page
                 dLabelTop += 80
                 shdTemp.ClearCharges()
                 ' Crosslet Fitched
-                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossCrossletFitched, 1, -1, ChargeFill.BaseTinctures.Argent)
+                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossCrossletFitched, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 10)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.CrossCrossletFitched
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
@@ -323,7 +323,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Pommel
-                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossPommel, 1, -1, ChargeFill.BaseTinctures.Argent)
+                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossPommel, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 70)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.CrossPommel
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
@@ -335,7 +335,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Calvary
-                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossCalvary, 1, -1, ChargeFill.BaseTinctures.Argent)
+                shdTemp.AddSubOrdinary(Charge.SubOrdinaries.CrossCalvary, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 130)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.CrossCalvary
                 subOrdInfo.tincture = ChargeFill.BaseTinctures.Argent
@@ -353,7 +353,7 @@ Partial Public Class Page
                 ' Bezant, Plate, Torteau, Hurt, Pellet, Pomme, Golpe, Fountain
                 shdTemp.ClearCharges()
                 ' Bezant
-                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
+                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 ' AddSubOrdinary is always given Argent, and each roundel's colour is then written
                 ' into Fill1 through the index it returned. The name of a roundel depends only on
                 ' that colour, so subOrdInfo.tincture below must name the same tincture, or a
@@ -370,7 +370,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Plate
-                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
+                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Argent
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 70)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Roundel
@@ -383,7 +383,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Torteau
-                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
+                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Gules
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 130)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Roundel
@@ -396,7 +396,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Hurt
-                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
+                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Azure
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 190)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Roundel
@@ -412,7 +412,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Pomme
-                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
+                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Vert
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 10)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Roundel
@@ -426,7 +426,7 @@ Partial Public Class Page
                 shdTemp.ClearCharges()
                 ' Pellet
                 shdTemp(1).SetFillType(ChargeFill.FillTypes.Tincture, ChargeFill.BaseTinctures.Gules, ChargeFill.BaseTinctures.Sable)
-                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
+                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Sable
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 70)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Roundel
@@ -440,7 +440,7 @@ Partial Public Class Page
                 shdTemp.ClearCharges()
                 ' Golpe
                 shdTemp(1).SetFillType(ChargeFill.FillTypes.Tincture, ChargeFill.BaseTinctures.Sable, ChargeFill.BaseTinctures.Sable)
-                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, 1, -1, ChargeFill.BaseTinctures.Argent)
+                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Roundel, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Purpure
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 130)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Roundel
@@ -453,7 +453,7 @@ Partial Public Class Page
 
                 shdTemp.ClearCharges()
                 ' Fountain
-                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Fountain, 1, -1, ChargeFill.BaseTinctures.Argent)
+                iSelected = shdTemp.AddSubOrdinary(Charge.SubOrdinaries.Fountain, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                 shdTemp.GetCharge(iSelected).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Argent
                 cnvasShield = SmallShield(shdTemp, dShieldTop, 190)
                 subOrdInfo.subOrdType = Charge.SubOrdinaries.Fountain

@@ -202,7 +202,7 @@ Partial Public Class Page
         FurArea.Children.Add(furObjCanv)
         ' The button is only ever made visible here. For modes 2 and below it keeps whatever
         ' visibility it already had.
-        If m_iShieldMode > 2 Then
+        If m_iShieldMode > utils.ShieldDesignMode.DivOfField Then
             MoreTincts.Visibility = System.Windows.Visibility.Visible
         End If
 

@@ -198,7 +198,7 @@ Partial Public Class Page
 
         End If
 
-        If m_iShieldMode > 3 Then
+        If m_iShieldMode > utils.ShieldDesignMode.Party Then
             ' *** quick fill add field div
 
             oShield0(1).SetFillType(ChargeFill.FillTypes.Tincture, ChargeFill.BaseTinctures.Sable, ChargeFill.BaseTinctures.Sable)
@@ -256,7 +256,7 @@ Partial Public Class Page
                     ' just display either a countercompony
                     ' any shape will suffice, as the image is small, 
                     ' so you can't really tell
-                    Dim iPos As Integer = oShield4.AddSubOrdinary(oCharge.SubOrdinaryType, 1, -1, ChargeFill.BaseTinctures.Argent)
+                    Dim iPos As Integer = oShield4.AddSubOrdinary(oCharge.SubOrdinaryType, DEFAULT_SHIELD_POS, -1, ChargeFill.BaseTinctures.Argent)
                     oShield4.GetCharge(iPos).Fill1.TinctureValue1 = ChargeFill.BaseTinctures.Gules
             End Select
 
@@ -372,7 +372,7 @@ Partial Public Class Page
         End Select
 
         ' Charges are added after the field so they appear above it.
-        If m_iShieldMode >= 4 Then
+        If m_iShieldMode >= utils.ShieldDesignMode.Transition Then
             ' *** only now draw the charges
 
             If v_shield.ChargeCount > 0 Then
