@@ -181,7 +181,6 @@ Public Class ChargeFill
                     Case BaseTinctures.vair
                         Return CreateVair(fillTrans)
                     Case Else
-                        Dim colorName As BaseTinctures = TincValue1
                         Dim texture As String = ""
                         If texture = "" Then
                             Return New System.Windows.Media.SolidColorBrush(System.Windows.Media.Color.FromArgb(255, 128, 128, 128))

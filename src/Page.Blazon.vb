@@ -107,7 +107,6 @@ Partial Public Class Page
         Return ret
     End Function
     Private Function DivisionClippedArea(v_t As Double, v_l As Double, v_w As Double, v_h As Double, v_fill As ChargeFill, v_cliGeo As PathGeometry, v_scrnArea As utils.ScreenAreaTypes, v_scrnAreaItem As Integer, Optional v_fillnum As Integer = 1, Optional v_fillTrans As ChargeFill.FillTransform = ChargeFill.FillTransform.None) As Rectangle
-        Dim fill As System.Windows.Media.Brush
         Dim ret As Rectangle
         Dim scrnItem As screenItem
         scrnItem.areaType = v_scrnArea
@@ -121,8 +120,7 @@ Partial Public Class Page
         ret.SetValue(Canvas.HeightProperty, v_h)
 
         ret.StrokeThickness = 1
-        fill = v_fill.GetFill(v_fillTrans)
-        ret.Fill = fill
+        ret.Fill = v_fill.GetFill(v_fillTrans)
         ' The clip geometry is in the rectangle's own coordinates, so it must be built relative to
         ' the given top and left, not to the shield.
         ret.Clip = v_cliGeo
@@ -231,7 +229,6 @@ Partial Public Class Page
                 Dim bInsertedByCharge As Boolean
                 Dim theCharge As Charge
                 Dim theChargeOnHonOrd As Charge
-                Dim maxCharge, maxChargeOnHonOrd As Integer
                 Dim chargePosItem As Integer
 
                 bInsertedByCharge = False
@@ -276,8 +273,8 @@ Partial Public Class Page
 
                 'charges between charge on honourable ordinary
                 bFirstCharge = True
-                For maxCharge = 0 To m_theShield.ChargeCount - 1
-                    theCharge = m_theShield.GetCharge(maxCharge)
+                For ourChargeIndex = 0 To m_theShield.ChargeCount - 1
+                    theCharge = m_theShield.GetCharge(ourChargeIndex)
                     If Not (theCharge.Deleted) Then
                         If theCharge.Type = Charge.ChargeType.SubOrdinary Then
                             chargePosItem = LocateChargePosItem(theCharge.Position)
@@ -299,11 +296,11 @@ Partial Public Class Page
                             End If
                         End If
                     End If
-                Next maxCharge
+                Next ourChargeIndex
 
                 'charges on the honourable ordinary
-                For maxChargeOnHonOrd = 0 To m_theShield.ChargeCount - 1
-                    theChargeOnHonOrd = m_theShield.GetCharge(maxChargeOnHonOrd)
+                For ourChargeIndex = 0 To m_theShield.ChargeCount - 1
+                    theChargeOnHonOrd = m_theShield.GetCharge(ourChargeIndex)
                     If Not (theChargeOnHonOrd.Deleted) Then
                         If theChargeOnHonOrd.Type = Charge.ChargeType.SubOrdinary Then
                             chargePosItem = LocateChargePosItem(theChargeOnHonOrd.Position)
@@ -314,7 +311,7 @@ Partial Public Class Page
                             End If
                         End If
                     End If
-                Next maxChargeOnHonOrd
+                Next ourChargeIndex
             End If
             ' Upper-cases the first letter. The string always starts with "A shield " here, so it
             ' is never empty.
@@ -365,8 +362,8 @@ Partial Public Class Page
             GetChargeBlazon = "Error location charge position"
         End If
     End Function
-    Private Function getLineName(v_LineTYpe As Shield.LineTypes) As String
-        Select Case v_LineTYpe
+    Private Function getLineName(v_LineType As Shield.LineTypes) As String
+        Select Case v_LineType
             Case Shield.LineTypes.None
                 ' Callers add the line name only when the type is not None, so this empty string
                 ' does not normally reach the text.
@@ -412,8 +409,8 @@ Partial Public Class Page
         End Select
         numericToText = sTemp
     End Function
-    Private Function getDivisionName(v_fieldDev As Shield.FieldDivisions, v_iDivisionCount As Integer) As String
-        Select Case v_fieldDev
+    Private Function getDivisionName(v_fieldDiv As Shield.FieldDivisions, v_iDivisionCount As Integer) As String
+        Select Case v_fieldDiv
             Case Shield.FieldDivisions.None
                 Return "none"
             Case Shield.FieldDivisions.PerBend
@@ -736,20 +733,20 @@ Partial Public Class Page
     ''' </summary>
     Private Function miniMasonedBox(v_top As Double, v_left As Double, v_tinc1 As ChargeFill.BaseTinctures, v_tinc2 As ChargeFill.BaseTinctures) As Canvas
         Dim myLine As Line
-        Dim myRect As Rectangle
+        Dim myRectangle As Rectangle
         Dim myLine2 As Line
         miniMasonedBox = New Canvas
         miniMasonedBox.SetValue(Canvas.TopProperty, v_top)
         miniMasonedBox.SetValue(Canvas.LeftProperty, v_left)
 
         'fill colour
-        myRect = New Rectangle
-        myRect.SetValue(Canvas.TopProperty, 0.0)
-        myRect.SetValue(Canvas.LeftProperty, 0.0)
-        myRect.Height = 20
-        myRect.Width = 20
-        myRect.Fill = New SolidColorBrush(ChargeFill.GetSolidColour(v_tinc1))
-        miniMasonedBox.Children.Add(myRect)
+        myRectangle = New Rectangle
+        myRectangle.SetValue(Canvas.TopProperty, 0.0)
+        myRectangle.SetValue(Canvas.LeftProperty, 0.0)
+        myRectangle.Height = 20
+        myRectangle.Width = 20
+        myRectangle.Fill = New SolidColorBrush(ChargeFill.GetSolidColour(v_tinc1))
+        miniMasonedBox.Children.Add(myRectangle)
 
         'horizontal masoning line
         myLine = New Line

@@ -158,9 +158,6 @@ Partial Public Class Page
         Dim cp As New clipPath
         Dim r As myRect = GetRect(utils.RectTypes.Field)
 
-        Dim dia As Double = (r.w / 5) ^ 2
-        dia = Sqrt(dia / 2)
-
         cp.StartPoint(r.l, r.t, True)
         cp.addLineTo(r.l, r.t + (r.h / 2))
         cp.addLineTo(r.l + (r.w / 2), r.t + (r.h / 2))
@@ -561,9 +558,6 @@ Partial Public Class Page
 
             Dim LineTypes As myRectLinetypes
 
-            cp1 = New clipPath
-            cp2 = New clipPath
-
             v_r.l = 0
             v_r.t = 0
             v_r.w = v_rect.w / 2
@@ -595,7 +589,7 @@ Partial Public Class Page
      ByVal v_Fill1 As ChargeFill, ByVal v_Fill2 As ChargeFill, ByVal v_bFullDetail As Boolean)
 
         Try
-            Dim cp As New clipPath
+            Dim cp As clipPath
 
 
             cnvsTarget.Children.Add(DivisionRectangle(v_rect.t, v_rect.l, _
@@ -639,13 +633,8 @@ Partial Public Class Page
 
     Private Sub DrawAreaPerPale(ByRef cnvsTarget As Canvas, ByVal v_rect As myRect, _
       ByVal v_FieldFill1 As ChargeFill, ByVal v_FieldFill2 As ChargeFill, ByVal v_bFullDetail As Boolean)
-        Dim cp As New clipPath, v_left As Double, v_dia As Double
+        Dim cp As clipPath
         Dim LineTypes As myRectLinetypes
-
-
-        v_dia = v_rect.w / 20
-
-        v_left = v_rect.h / 9
 
         cnvsTarget.Children.Add(DivisionRectangle(v_rect.t, v_rect.l, _
         v_rect.w, v_rect.h, v_FieldFill2, utils.ScreenAreaTypes.DivisionOfField, 2, 1, ChargeFill.FillTransform.None))

@@ -27,7 +27,6 @@ Partial Public Class Page
         Dim v_ypos2 As Double
         Dim v_item1_count As Integer
         Dim v_item2_count As Integer
-        Dim v_iIndex2 As Integer
 
         If m_theShield.ChargeCount > 0 Then
             v_iNewSubOrdinary_index = LocateChargePosItem(v_ishieldPos)
@@ -263,7 +262,7 @@ Partial Public Class Page
     Private Sub ShowTinctures()
         Dim v_tinctureOption As tinctureSelection
         Dim v_charge As Charge
-        Dim v_gridcolumn As Integer
+        Dim v_sliderStep As Integer
         Dim v_bShowForFur As Boolean
 
         v_bShowForFur = False
@@ -277,11 +276,11 @@ Partial Public Class Page
                     sldDivCount.Minimum = 1
                     sldDivCount.Maximum = 3
                     DivCountArea.Visibility = Windows.Visibility.Visible
-                    v_gridcolumn = m_theShield.DivisionCount
+                    v_sliderStep = m_theShield.DivisionCount
                     ' Maps a division count of 6, 8 or 10 onto slider steps 1, 2 or 3. For
                     ' example, 8 gives (8 - 6) / 2 + 1 = 2.
-                    v_gridcolumn = CType(((v_gridcolumn - 6) / 2) + 1, Integer)
-                    sldDivCount.Value = v_gridcolumn
+                    v_sliderStep = CType(((v_sliderStep - 6) / 2) + 1, Integer)
+                    sldDivCount.Value = v_sliderStep
                 Case Shield.FieldDivisions.Gyronny
                     v_tinctureOption = tinctureSelection.two
                     DivCountArea.Visibility = Windows.Visibility.Collapsed
@@ -439,6 +438,7 @@ Partial Public Class Page
             Dim pos As Integer
             Dim v_charge As XElement
             Dim v_honourableOrdinaryType As Charge.HonourableOrdinaries
+            Dim v_subOrdinaryType As Charge.SubOrdinaries
 
             ' Any parse error, missing element or missing required attribute throws and is
             ' reported as -1. Field colours and charges applied before the failure stay on
@@ -502,10 +502,7 @@ Partial Public Class Page
                                     v_newCharge = m_theShield.GetCharge(v_idx)
                                     SetItemColour(v_newCharge.Fill1, v_xelem)
                                 Case Charge.ChargeType.SubOrdinary
-                                    ' The subtype is read through the HonourableOrdinaries enum
-                                    ' and cast to SubOrdinaries below. Only the integer value
-                                    ' carries over.
-                                    v_honourableOrdinaryType = CType(CType(v_charge.Attribute("subtype"), Integer), Charge.HonourableOrdinaries)
+                                    v_subOrdinaryType = CType(CType(v_charge.Attribute("subtype"), Integer), Charge.SubOrdinaries)
                                     pos = 0
                                     ' A missing shieldpos falls back to 0, which must still pass
                                     ' the position check.
@@ -515,7 +512,7 @@ Partial Public Class Page
                                     ' Sub-ordinaries whose position has no group entry are
                                     ' silently dropped.
                                     If LocateChargePosItem(pos) <> -1 Then
-                                        v_idx = m_theShield.AddSubOrdinary(CType(v_honourableOrdinaryType, Charge.SubOrdinaries), pos, -1, ChargeFill.BaseTinctures.Argent)
+                                        v_idx = m_theShield.AddSubOrdinary(v_subOrdinaryType, pos, -1, ChargeFill.BaseTinctures.Argent)
                                         v_xelem = v_charge.Element("colour")
                                         v_newCharge = m_theShield.GetCharge(v_idx)
                                         SetItemColour(v_newCharge.Fill1, v_xelem)

@@ -353,7 +353,6 @@ Partial Public Class Page
         Dim fBarHeight As Double = rect.h / 3
         Dim square As New myRect
         Dim lineType As myRectLinetypes
-        clip = New clipPath
 
         square.l = 0
         square.t = 0
@@ -429,7 +428,6 @@ Partial Public Class Page
 
     Private Function ShieldPointOffset(v_rectType As utils.RectTypes, v_iShieldPos As Integer) As Point
         Dim pt As New Point
-        Dim rRect As myRect = GetRect(v_rectType)
 
         Return pt
     End Function
@@ -508,7 +506,7 @@ Partial Public Class Page
 
     ''' <summary>
     ''' Two nested shield outlines; the gap between them, a fifteenth of the field width, is the
-    ''' orle. For w = 150, fInner is 130 at an inset of 10 and fOuter is 110 at an inset of 20, so
+    ''' orle. For w = 150, fOuter is 130 at an inset of 10 and fInner is 110 at an inset of 20, so
     ''' each fills the width as 1 + 13 + 1 and 2 + 11 + 2 fifteenths.
     ''' </summary>
     Private Function DrawOrleSelection() As PathGeometry
@@ -521,25 +519,25 @@ Partial Public Class Page
         rField = GetRect(utils.RectTypes.Field)
         fScale = rField.w / 15
 
-        fInner = (rField.w * 13) / 15
-        fOuter = (rField.w * 11) / 15
+        fOuter = (rField.w * 13) / 15
+        fInner = (rField.w * 11) / 15
 
-        rInner = GetRect(fInner)
+        rOuter = GetRect(fOuter)
 
         Dim width As Double = fScale
-        rInner.l = rField.l + width
-        rInner.t = rField.t + width
+        rOuter.l = rField.l + width
+        rOuter.t = rField.t + width
 
 
         ' Draw Outer edge
-        AddShieldOutlinePath(clip, rInner)
+        AddShieldOutlinePath(clip, rOuter)
 
         ' Draw InnerEdge
-        rOuter = GetRect(fOuter)
+        rInner = GetRect(fInner)
         width = fScale * 2
-        rOuter.l = rField.l + width
-        rOuter.t = rField.t + width
-        AddShieldOutlinePath(clip, rOuter)
+        rInner.l = rField.l + width
+        rInner.t = rField.t + width
+        AddShieldOutlinePath(clip, rInner)
 
         Return clip.getPath
 
@@ -552,10 +550,10 @@ Partial Public Class Page
     Private Function DrawBordureSelection() As PathGeometry
         ' Outer Outline 5.5mm from edge
         ' Inner Outline 5.5mm from edge
-        Dim fOuter, fInner As Double
+        Dim fInset, fInner As Double
 
         Dim clip As New clipPath
-        Dim rOuter, rInner, rField As myRect
+        Dim rInner, rField As myRect
 
         rField = GetRect(utils.RectTypes.Field)
 
@@ -564,9 +562,9 @@ Partial Public Class Page
 
         fInner = (rField.w * 4) / 6
         rInner = GetRect(fInner)
-        fOuter = rField.w / 6
-        rInner.l = rField.l + fOuter
-        rInner.t = rField.t + fOuter
+        fInset = rField.w / 6
+        rInner.l = rField.l + fInset
+        rInner.t = rField.t + fInset
 
         AddShieldOutlinePath(clip, rInner)
         Return clip.getPath
@@ -676,7 +674,6 @@ Partial Public Class Page
             masterpath = Me.Resources(data)
             shapeClip = masterpath.Data
             myPath = CopyPath(shapeClip, v_rectType, v_ScrnX, v_ScrnY, 0, True, True)
-            myClip = New System.Windows.Media.PathGeometry
             myClip = myPath.getPath()
             myClip.Transform = offset
             path2 = New System.Windows.Shapes.Path

@@ -8,7 +8,7 @@ Partial Public Class Page
 
     Inherits UserControl
 
-#Region "Screen Drawing Methods - to be separated later"
+#Region "Screen Drawing Methods"
 
 #Region "Option to set division of field: lines, tinctures, and button"
 
@@ -29,7 +29,6 @@ Partial Public Class Page
         ' Called before the thumbnails are built so the rest of the screen is disabled while the
         ' popup is open.
         DisableAllOptions()
-        LHshield(1).SetFillType(ChargeFill.FillTypes.Tincture, ChargeFill.BaseTinctures.Sable, ChargeFill.BaseTinctures.Sable)
 
         ' Areas 1 to 3 get different tinctures so each division shows as contrasting areas in its
         ' thumbnail.

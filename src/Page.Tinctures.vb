@@ -372,8 +372,6 @@ finish:
         ' Tag must convert with CInt to a line type; otherwise the cast throws before the shield
         ' changes.
         Dim theCanvas As Canvas = sender
-        Dim theLT As Shield.LineTypes
-        theLT = CInt(theCanvas.Tag)
         m_theShield.FieldLineType = CInt(theCanvas.Tag)
         ' The main shield is redrawn so the new division line shows.
         DrawMainShield()
@@ -389,7 +387,7 @@ finish:
         Dim doDraw As Boolean
         Dim spaceBetweenShields As Double = 50
 
-        Dim newSubOrdinaryToPut As Page.SubOrdinaryInfo
+        Dim newSubOrdinaryToPut As SubOrdinaryInfo
         newSubOrdinaryToPut = theCanv.Tag
 
         Popup2Title.Text = "Select the position on the shield"

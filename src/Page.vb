@@ -72,9 +72,7 @@ Partial Public Class Page
 
         Dim iMin As Integer = 1
         Dim iMax As Integer = 10
-        Dim ihonOrd As Charge.HonourableOrdinaries = CType(CInt(Math.Floor((iMax - iMin + 1) * Rnd())) + iMin, Charge.HonourableOrdinaries)
-
-        Return ihonOrd
+        Return CType(CInt(Math.Floor((iMax - iMin + 1) * Rnd())) + iMin, Charge.HonourableOrdinaries)
 
     End Function
 
@@ -160,9 +158,7 @@ Partial Public Class Page
 
         Dim iMin As Integer = 0
         Dim iMax As Integer = 7
-        Dim iFieldDiv As Shield.FieldDivisions = CType(CInt(Math.Floor((iMax - iMin + 1) * Rnd())) + iMin, Shield.FieldDivisions)
-
-        Return iFieldDiv
+        Return CType(CInt(Math.Floor((iMax - iMin + 1) * Rnd())) + iMin, Shield.FieldDivisions)
 
     End Function
 
@@ -176,8 +172,7 @@ Partial Public Class Page
         ' Drawn to differ from the first tincture, so divided fields never show the same tincture
         ' twice.
         Dim FieldTincture2 As Integer = RandomTincture(FieldTincture1)
-        Dim iFieldDiv As Integer
-        Dim IOIndex As Integer
+        Dim honOrdIndex As Integer
         Dim honOrd As Charge.HonourableOrdinaries
 
         ' Field 1 is set in every mode. Field 2 and the division are only changed in Transition
@@ -187,8 +182,7 @@ Partial Public Class Page
         Select Case m_iShieldMode
             Case utils.ShieldDesignMode.Transition, utils.ShieldDesignMode.DivOfField
 
-                iFieldDiv = RandomDivisionOfField()
-                m_theShield.DivisionOfField = CType(iFieldDiv, Shield.FieldDivisions)
+                m_theShield.DivisionOfField = RandomDivisionOfField()
                 m_theShield(2).SetFillType(ChargeFill.FillTypes.Tincture, CType(FieldTincture2, ChargeFill.BaseTinctures), ChargeFill.BaseTinctures.Sable)
 
                 If m_iShieldMode = utils.ShieldDesignMode.Transition Then
@@ -199,10 +193,10 @@ Partial Public Class Page
                     Else
                         honOrd = RandomHonourableOrdinary()
                         m_theShield.ClearCharges()
-                        IOIndex = m_theShield.AddHonourableOrdinary(honOrd, -1)
+                        honOrdIndex = m_theShield.AddHonourableOrdinary(honOrd, -1)
                         ' The ordinary gets a third tincture that differs from both field
                         ' tinctures.
-                        m_theShield.GetCharge(IOIndex).Fill1.TinctureValue1 = CType(RandomTincture(FieldTincture1, FieldTincture2), ChargeFill.BaseTinctures)
+                        m_theShield.GetCharge(honOrdIndex).Fill1.TinctureValue1 = CType(RandomTincture(FieldTincture1, FieldTincture2), ChargeFill.BaseTinctures)
                     End If
                 End If
 
@@ -285,12 +279,10 @@ Partial Public Class Page
     Private Sub sldDivCount_ValueChanged(sender As System.Object, e As Windows.RoutedPropertyChangedEventArgs(Of System.Double))
 
         ' Slider events are ignored until initialisation has finished.
-        Dim bInit As Boolean = m_bInitialised
-
-        If bInit Then
+        If m_bInitialised Then
             Dim sld As Slider = CType(sender, Slider)
             ' Math.Round rounds halves to even, so 2.5 becomes 2.
-            Dim iSliderVal As Double = Math.Round(sld.Value)
+            Dim dSliderVal As Double = Math.Round(sld.Value)
             ' Every selection other than barry, paly or bendy resets the count to 6.
             Dim iNewValue As Integer = 6
 
@@ -300,7 +292,7 @@ Partial Public Class Page
                         Case Shield.FieldDivisions.Barry, Shield.FieldDivisions.Paly, Shield.FieldDivisions.Bendy
                             ' Each slider step adds two divisions: slider 1 gives 6, slider 3
                             ' gives 10.
-                            iNewValue = 6 + ((CInt(iSliderVal) - 1) * 2)
+                            iNewValue = 6 + ((CInt(dSliderVal) - 1) * 2)
                     End Select
 
             End Select
@@ -385,8 +377,7 @@ Partial Public Class Page
 
             If Not groupItem.Attribute("onparent") Is Nothing Then
                 ' Only the exact lowercase "true" sets the flag.
-                Dim op As Boolean = CType(groupItem.Attribute("onparent"), String) = "true"
-                If op Then
+                If CType(groupItem.Attribute("onparent"), String) = "true" Then
                     m_oaChargePosGroups(iCount).IsOnParent = True
                 End If
             End If
@@ -534,10 +525,9 @@ Partial Public Class Page
         Dim client As New System.Net.WebClient
 
         Try
-            Dim sAddress = m_sSHIELDDATA
             ' The Uri constructor throws on a relative address, so m_sSHIELDDATA must be absolute.
             ' The exception is swallowed and nothing is downloaded.
-            Dim uri = New Uri(sAddress)
+            Dim uri = New Uri(m_sSHIELDDATA)
 
             AddHandler client.DownloadStringCompleted, AddressOf client_DownLoadCompleted
             client.DownloadStringAsync(uri)

@@ -9,26 +9,26 @@ Public Class clipPath
 
     Private PathFigures() As PathFigure
     Private PathSegments() As PathSegmentCollection
-    Private NumSegments As Integer = 0
-    Private CurrentSeg As Integer = 0
+    Private NumFigures As Integer = 0
+    Private CurrentFigure As Integer = 0
 
     Public Sub StartPoint(ByVal x As Double, ByVal y As Double, Optional ByVal Closed As Boolean = True)
-        NumSegments += 1
+        NumFigures += 1
         ' The arrays are sized one past the figure count, so the top slot stays empty and getPath
         ' stops before it.
-        ReDim Preserve PathFigures(0 To NumSegments)
-        ReDim Preserve PathSegments(0 To NumSegments)
+        ReDim Preserve PathFigures(0 To NumFigures)
+        ReDim Preserve PathSegments(0 To NumFigures)
 
         ' Segments always go to the most recently started figure.
-        CurrentSeg = NumSegments - 1
+        CurrentFigure = NumFigures - 1
 
-        PathFigures(CurrentSeg) = New PathFigure()
-        PathSegments(CurrentSeg) = New PathSegmentCollection()
+        PathFigures(CurrentFigure) = New PathFigure()
+        PathSegments(CurrentFigure) = New PathSegmentCollection()
 
-        PathFigures(CurrentSeg).StartPoint = New Point(x, y)
-        PathFigures(CurrentSeg).IsClosed = Closed
-        PathFigures(CurrentSeg).Segments = PathSegments(CurrentSeg)
-        PathSegments(CurrentSeg).Clear()
+        PathFigures(CurrentFigure).StartPoint = New Point(x, y)
+        PathFigures(CurrentFigure).IsClosed = Closed
+        PathFigures(CurrentFigure).Segments = PathSegments(CurrentFigure)
+        PathSegments(CurrentFigure).Clear()
 
     End Sub
 
@@ -36,31 +36,31 @@ Public Class clipPath
     ''' Unlike the other overload, this figure is always closed.
     ''' </summary>
     Public Sub StartPoint(ByVal p As Point)
-        NumSegments += 1
-        ReDim Preserve PathFigures(0 To NumSegments)
-        ReDim Preserve PathSegments(0 To NumSegments)
+        NumFigures += 1
+        ReDim Preserve PathFigures(0 To NumFigures)
+        ReDim Preserve PathSegments(0 To NumFigures)
 
-        CurrentSeg = NumSegments - 1
+        CurrentFigure = NumFigures - 1
 
-        PathFigures(CurrentSeg) = New PathFigure()
-        PathSegments(CurrentSeg) = New PathSegmentCollection()
+        PathFigures(CurrentFigure) = New PathFigure()
+        PathSegments(CurrentFigure) = New PathSegmentCollection()
 
-        PathFigures(CurrentSeg).StartPoint = p
-        PathFigures(CurrentSeg).IsClosed = True
-        PathFigures(CurrentSeg).Segments = PathSegments(CurrentSeg)
-        PathSegments(CurrentSeg).Clear()
+        PathFigures(CurrentFigure).StartPoint = p
+        PathFigures(CurrentFigure).IsClosed = True
+        PathFigures(CurrentFigure).Segments = PathSegments(CurrentFigure)
+        PathSegments(CurrentFigure).Clear()
     End Sub
 
     Public Sub addLineTo(ByVal x As Double, ByVal y As Double)
         Dim ln As New LineSegment()
         ln.Point = New Point(x, y)
-        PathSegments(CurrentSeg).Add(ln)
+        PathSegments(CurrentFigure).Add(ln)
     End Sub
 
     Public Sub addLineTo(ByVal p As Point)
         Dim ln As New LineSegment()
         ln.Point = p
-        PathSegments(CurrentSeg).Add(ln)
+        PathSegments(CurrentFigure).Add(ln)
     End Sub
 
     ''' <summary>
@@ -71,7 +71,7 @@ Public Class clipPath
         ln.Point = New Point(x, y)
         ln.IsLargeArc = False
         ln.Size = New Size(radius, radius)
-        PathSegments(CurrentSeg).Add(ln)
+        PathSegments(CurrentFigure).Add(ln)
     End Sub
 
     Public Sub addArcTo(ByVal p As Point, ByVal largeArc As Boolean, ByVal radius As Double)
@@ -79,7 +79,7 @@ Public Class clipPath
         ln.Point = p
         ln.IsLargeArc = largeArc
         ln.Size = New Size(radius, radius)
-        PathSegments(CurrentSeg).Add(ln)
+        PathSegments(CurrentFigure).Add(ln)
     End Sub
 
     Public Sub addArcTo(ByVal p As Point, ByVal sweepDir As SweepDirection, ByVal radius As Double)
@@ -88,7 +88,7 @@ Public Class clipPath
         ln.IsLargeArc = False
         ln.SweepDirection = sweepDir
         ln.Size = New Size(radius, radius)
-        PathSegments(CurrentSeg).Add(ln)
+        PathSegments(CurrentFigure).Add(ln)
     End Sub
 
     Public Sub addArcTo(ByVal p As Point, ByVal sweepDir As SweepDirection, ByVal radius As Double, ByVal v_bLargeArc As Boolean)
@@ -97,13 +97,13 @@ Public Class clipPath
         ln.IsLargeArc = v_bLargeArc
         ln.SweepDirection = sweepDir
         ln.Size = New Size(radius, radius)
-        PathSegments(CurrentSeg).Add(ln)
+        PathSegments(CurrentFigure).Add(ln)
     End Sub
 
     Public Function getPath() As PathGeometry
         Dim pathFigs As New PathFigureCollection()
 
-        For n As Integer = 0 To NumSegments - 1
+        For n As Integer = 0 To NumFigures - 1
             pathFigs.Add(PathFigures(n))
         Next
 

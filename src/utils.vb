@@ -9,17 +9,17 @@ Module utils
     ''' Builds an arc to the given point with equal radii, always taking the shorter arc. Like LSeg,
     ''' the segment starts where the previous segment in its figure ended.
     ''' </summary>
-    Public Function ArcSeg(ByVal shieldLeft As Double, ByVal shieldTop As Double, ByVal radius As Double) As ArcSegment
+    Public Function ArcSeg(ByVal x As Double, ByVal y As Double, ByVal radius As Double) As ArcSegment
         Dim ArcSeg1 As New System.Windows.Media.ArcSegment
-        ArcSeg1.Point = New System.Windows.Point(shieldLeft, shieldTop)
+        ArcSeg1.Point = New System.Windows.Point(x, y)
         ArcSeg1.IsLargeArc = False
         ArcSeg1.Size = New System.Windows.Size(radius, radius)
         Return ArcSeg1
     End Function
 
-    Public Function LSeg(ByVal shieldLeft As Double, ByVal shieldTop As Double) As LineSegment
+    Public Function LSeg(ByVal x As Double, ByVal y As Double) As LineSegment
         Dim LSeg1 As New System.Windows.Media.LineSegment
-        LSeg1.Point = New System.Windows.Point(shieldLeft, shieldTop)
+        LSeg1.Point = New System.Windows.Point(x, y)
         Return LSeg1
     End Function
 
