@@ -46,7 +46,7 @@ Partial Public Class Page
     Friend WithEvents RHOptionArea As Canvas
     Friend WithEvents ChargeOptions As Canvas
 
-#Region "Attributes"
+#Region "Random Values"
     ''' <summary>
     ''' Returns True with a chance of one in v_iOdds. For example, 8 draws a whole number from 1 to
     ''' 8 and only 1 counts, so 1 gives always True.

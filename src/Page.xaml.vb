@@ -179,8 +179,6 @@ Partial Public Class Page
     End Sub
 
     Private Sub DrawShieldTools()
-        Dim oChargeFill0 As New ChargeFill
-        Dim oChargeFill00 As New ChargeFill
         Dim oShield0 As New Shield
 
         oShield0(1).SetFillType(ChargeFill.FillTypes.Tincture, ChargeFill.BaseTinctures.Sable, ChargeFill.BaseTinctures.Sable)
@@ -386,7 +384,6 @@ Partial Public Class Page
     Private Sub DrawCharges(ByRef cnvsTarget As Canvas, ByVal v_shield As Shield, ByVal v_rectType As utils.RectTypes, ByVal v_iParent As Integer)
         Dim i As Integer
         Dim bCharged As Boolean
-        Dim iCount As Integer = -1
 
         ' *** Draw Borders
         For i = 0 To v_shield.ChargeCount - 1
