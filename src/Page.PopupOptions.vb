@@ -44,7 +44,7 @@ Partial Public Class Page
         'No Division of the Field
         LHshield.DivisionOfField = Shield.FieldDivisions.None
         ' Thumbnails sit in rows 90 apart, with lefts at 10, 70, 130 and 190 (60 apart). Labels
-        ' start 50 below the shield and 5 further left.
+        ' start 50 below the shield and 5 or 10 further left.
         cnvSmallShield = SmallShield(LHshield, SmallShieldTop, 10)
         ' The Tag holds the FieldDivisions value. SetFieldDivision and SetDivisionHelpText read it
         ' back, so every thumbnail needs its Tag set.
